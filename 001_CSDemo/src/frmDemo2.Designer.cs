@@ -1306,32 +1306,32 @@ namespace CSDemo
 
 		private void mnuType_TextBox_Click(object sender, System.EventArgs e)
 		{
-			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.TEXTBOX;
+			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.TextBox;
 		}
 
 		private void mnuType_ComboBox_Click(object sender, System.EventArgs e)
 		{
-			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.COMBOBOX;		
+			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.ComboBox;		
 		}
 
 		private void mnuType_CheckBox_Click(object sender, System.EventArgs e)
 		{
-			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.CHECKBOX;		
+			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.CheckBox;		
 		}
 
 		private void mnuType_Calendar_Click(object sender, System.EventArgs e)
 		{
-			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.CALENDAR;		
+			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.Calendar;		
 		}
 
 		private void mnuType_Button_Click(object sender, System.EventArgs e)
 		{
-			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.BUTTON;		
+			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.Button;		
 		}
 
 		private void mnuType_HyperLink_Click(object sender, System.EventArgs e)
 		{
-			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.HYPERLINK;		
+			grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.HyperLink;		
 		}
 
 		private void mnuType_Default_Click(object sender, System.EventArgs e)
@@ -1366,7 +1366,7 @@ namespace CSDemo
 
 		private void mnuMask_Numeric_Click(object sender, System.EventArgs e)
 		{
-			grid1.Selection.Mask = FlexCell.Grid.MaskEnum.NUMERIC;		
+			grid1.Selection.Mask = FlexCell.Grid.MaskEnum.Numeric;		
 		}
 
 		private void mnuMask_Default_Click(object sender, System.EventArgs e)

@@ -1,4 +1,4 @@
-Partial Class AlignButton
+Partial Class PopupAlign
     Inherits System.Windows.Forms.PictureBox
 
     'Required by the Windows Form Designer

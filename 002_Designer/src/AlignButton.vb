@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On 
 Imports System.Drawing.Drawing2D
 
-Public Class AlignButton
+Public Class PopupAlign
     Inherits System.Windows.Forms.PictureBox
 
     Public Event Click(ByVal Sender As Object, ByVal e As ClickEventArgs)
@@ -79,27 +79,27 @@ Public Class AlignButton
         DC = e.Graphics.GetHdc()
 
 
-        hdcMem = CreateMemoryDC(DC, Me.ClientSize.Width, Me.ClientSize.Height)
+        hdcMem = CreateCompatibleBuffer(DC, Me.ClientSize.Width, Me.ClientSize.Height)
 
-        DrawFilledRectangle(hdcMem, 0, 0, Me.Width, Me.Height, LightenColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), LightenColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), False, 1)
+        DrawGradient(hdcMem, 0, 0, Me.Width, Me.Height, ModifyColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), ModifyColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), False, 1)
 
         Select Case State
             Case 0
             Case 1
                 ' The two rectangles share column 22, so their borders merge into one divider
                 ' line.
-                DrawFilledRectangle(hdcMem, 0, 0, 23, 22, BorderColor, BtnShade, False, 1)
-                DrawFilledRectangle(hdcMem, 22, 0, 13, 22, BorderColor, BtnShade, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, BorderColor, BtnShade, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, BorderColor, BtnShade, False, 1)
             Case 2
-                DrawFilledRectangle(hdcMem, 0, 0, 23, 22, BorderColor, HiColor, False, 1)
-                DrawFilledRectangle(hdcMem, 22, 0, 13, 22, BorderColor, BtnShade, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, BorderColor, HiColor, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, BorderColor, BtnShade, False, 1)
             Case 3
-                DrawFilledRectangle(hdcMem, 0, 0, 23, 22, BorderColor, BtnShade, False, 1)
-                DrawFilledRectangle(hdcMem, 22, 0, 13, 22, BorderColor, HiColor, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, BorderColor, BtnShade, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, BorderColor, HiColor, False, 1)
         End Select
 
-        TransparentBlt(hdcMem, 3, 3, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, &HCC0020)
-        TransparentBlt(hdcMem, 26, 10, 5, 3, ArrowImage, 0, 0, 5, 3, &H8800C6)
+        DrawBitmapEx(hdcMem, 3, 3, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, &HCC0020)
+        DrawBitmapEx(hdcMem, 26, 10, 5, 3, ArrowImage, 0, 0, 5, 3, &H8800C6)
         BitBlt(DC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
 
 
@@ -215,12 +215,12 @@ Public Class AlignButton
         DC = e.Graphics.GetHdc()
 
 
-        hdcMem = CreateMemoryDC(DC, PictureBox1.ClientSize.Width, PictureBox1.ClientSize.Height)
+        hdcMem = CreateCompatibleBuffer(DC, PictureBox1.ClientSize.Width, PictureBox1.ClientSize.Height)
 
-        DrawFilledRectangle(hdcMem, 0, 0, PictureBox1.Width, PictureBox1.Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
+        DrawGradient(hdcMem, 0, 0, PictureBox1.Width, PictureBox1.Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
         For imgy = 0 To 2
             For imgx = 0 To 3
-                TransparentBlt(hdcMem, 8 + imgx * 28, 8 + imgy * 27, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, &HCC0020)
+                DrawBitmapEx(hdcMem, 8 + imgx * 28, 8 + imgy * 27, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, &HCC0020)
             Next
         Next
 

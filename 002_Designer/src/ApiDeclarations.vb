@@ -85,9 +85,17 @@ Friend Module ApiDeclarations
     Public Const DRAWSTATE_FLAGS As Short = 417
     Public Const COLORONCOLOR As Short = 3
     Public Const SW_SHOW As Integer = 5
+    Public Const PS_SOLID As Integer = 0
+    Public Const NULL_BRUSH As Integer = 5
+    Public Const HALFTONE As Integer = 4
+    Public Const DI_NORMAL As Integer = 3
+    Public Const DST_ICON As Integer = 3
+    Public Const DSS_MONO As Integer = &H80
 
 
     Public Declare Function GetVersion Lib "kernel32" () As Integer
+
+    Public Declare Function MulDiv Lib "kernel32" (ByVal nNumber As Integer, ByVal nNumerator As Integer, ByVal nDenominator As Integer) As Integer
 
     Public Declare Function CreateCompatibleDC Lib "gdi32" (ByVal hdc As IntPtr) As IntPtr
 

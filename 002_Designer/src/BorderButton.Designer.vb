@@ -1,4 +1,4 @@
-Partial Class BorderButton
+Partial Class PopupBorder
     Inherits System.Windows.Forms.PictureBox
 
     'UserControl overrides dispose to clean up the component list.

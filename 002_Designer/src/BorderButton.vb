@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 ''' cells in border.bmp, and the right part shows a drop arrow. PictureBox1 serves as the pop-up
 ''' palette. Clicked reports a style index from 0 to 11.
 ''' </summary>
-Public Class BorderButton
+Public Class PopupBorder
     Inherits System.Windows.Forms.PictureBox
 
 #Region "Control Firing Event Declarations"
@@ -115,10 +115,10 @@ Public Class BorderButton
         lDC = e.Graphics.GetHdc
 
         ' Create any bitmaps needed in memory device context
-        hdcMem = BitmapManagement.CreateMemoryDC(lDC, Me.ClientSize.Width, Me.ClientSize.Height)
+        hdcMem = CreateCompatibleBuffer(lDC, Me.ClientSize.Width, Me.ClientSize.Height)
 
         '' Draw background
-        BitmapManagement.DrawGradient(hdcMem, 0, 0, Me.Width, Me.Height, BitmapManagement.AdjustColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), BitmapManagement.AdjustColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), False, 1)
+        DrawGradient(hdcMem, 0, 0, Me.Width, Me.Height, ModifyColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), ModifyColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), False, 1)
 
 
         ''''button
@@ -127,25 +127,25 @@ Public Class BorderButton
                 ' Nothing to draw
             Case 1
                 ' Mouse over the button
-                BitmapManagement.DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonPressed, False, 1)
-                BitmapManagement.DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonPressed, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonPressed, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonPressed, False, 1)
             Case 2
                 ' Image part pressed
-                BitmapManagement.DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonStressed, False, 1)
-                BitmapManagement.DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonPressed, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonStressed, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonPressed, False, 1)
             Case 3
                 ' Arrow part pressed
-                BitmapManagement.DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonPressed, False, 1)
-                BitmapManagement.DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonStressed, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonPressed, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonStressed, False, 1)
         End Select
 
 
         ' SRCAND ANDs the cell into the gradient, so white bitmap pixels let the background show
         ' through.
-        BitmapManagement.DrawBitmap(hdcMem, 4, 4, 13, 13, picb, x * 13, id * 13, 13, 13, SRCAND)
+        DrawBitmapEx(hdcMem, 4, 4, 13, 13, picb, x * 13, id * 13, 13, 13, SRCAND)
 
         ''arrow of the button
-        BitmapManagement.DrawBitmap(hdcMem, 26, 10, 5, 3, arrowbmp, 0, 0, 5, 3, SRCAND)
+        DrawBitmapEx(hdcMem, 26, 10, 5, 3, arrowbmp, 0, 0, 5, 3, SRCAND)
 
         ' Image is drawn to the UserControl
         BitBlt(lDC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, SRCCOPY)
@@ -301,16 +301,16 @@ Public Class BorderButton
 
         With PictureBox1
             ' Create any bitmaps needed in memory device context
-            MemDC = BitmapManagement.CreateMemoryDC(lDC, .ClientSize.Width, .ClientSize.Height)
+            MemDC = CreateCompatibleBuffer(lDC, .ClientSize.Width, .ClientSize.Height)
 
             ' Blank background to start
-            BitmapManagement.DrawGradient(MemDC, 0, 0, .Width, .Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
+            DrawGradient(MemDC, 0, 0, .Width, .Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
             ' Cells sit 25 pixels apart after an 8-pixel margin. Column 3 spans x 83 to 96, which
             ' with the margin gives the 104-pixel palette width.
             For i = 0 To 2
                 For j = 0 To 3
                     '25 pixels is the distance between button starts
-                    BitmapManagement.DrawBitmap(MemDC, 8 + (j * 25), 8 + (i * 25), 13, 13, picb, j * 13, i * 13, 13, 13, SRCAND)
+                    DrawBitmapEx(MemDC, 8 + (j * 25), 8 + (i * 25), 13, 13, picb, j * 13, i * 13, 13, 13, SRCAND)
                 Next j
             Next i
 

@@ -1,4 +1,4 @@
-Partial Class ColorButton
+Partial Class PopupColor
     Inherits System.Windows.Forms.PictureBox
 
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -6,7 +6,7 @@ Imports FlexCell
 
 #Const IsOCX = True
 
-Public Class ColorButton
+Public Class PopupColor
 
     Public Event Change(ByVal Sender As Object, ByVal e As System.EventArgs)
 
@@ -54,20 +54,20 @@ Public Class ColorButton
         Dim hdcImg As IntPtr
         ' Drawing goes to an off-screen DC. Only the clip rectangle is copied to the control,
         ' and the buffer is deleted before the HDC is released.
-        hdcImg = Win.CreateBufferDC(hdcButton, Me.ClientSize.Width, Me.ClientSize.Height)
-        Win.FillRectangle(hdcImg, 0, 0, Width, Height, Win.ShadeColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), Win.ShadeColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), False, 1)
+        hdcImg = CreateCompatibleBuffer(hdcButton, Me.ClientSize.Width, Me.ClientSize.Height)
+        DrawGradient(hdcImg, 0, 0, Width, Height, ModifyColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), ModifyColor(ColorTranslator.ToWin32(SystemColors.Control), 0.97F), False, 1)
         ' 0 = normal, 1 = hover, 2 = apply part pressed, 3 = arrow part pressed.
         Select Case iButton_Down
             Case 0
             Case 1
-                Win.FillRectangle(hdcImg, 0, 0, 23, 22, iBorderColor, iHotColor, False, 1)
-                Win.FillRectangle(hdcImg, 22, 0, 13, 22, iBorderColor, iHotColor, False, 1)
+                DrawGradient(hdcImg, 0, 0, 23, 22, iBorderColor, iHotColor, False, 1)
+                DrawGradient(hdcImg, 22, 0, 13, 22, iBorderColor, iHotColor, False, 1)
             Case 2
-                Win.FillRectangle(hdcImg, 0, 0, 23, 22, iBorderColor, iDownColor, False, 1)
-                Win.FillRectangle(hdcImg, 22, 0, 13, 22, iBorderColor, iHotColor, False, 1)
+                DrawGradient(hdcImg, 0, 0, 23, 22, iBorderColor, iDownColor, False, 1)
+                DrawGradient(hdcImg, 22, 0, 13, 22, iBorderColor, iHotColor, False, 1)
             Case 3
-                Win.FillRectangle(hdcImg, 0, 0, 23, 22, iBorderColor, iHotColor, False, 1)
-                Win.FillRectangle(hdcImg, 22, 0, 13, 22, iBorderColor, iDownColor, False, 1)
+                DrawGradient(hdcImg, 0, 0, 23, 22, iBorderColor, iHotColor, False, 1)
+                DrawGradient(hdcImg, 22, 0, 13, 22, iBorderColor, iDownColor, False, 1)
         End Select
         ' 0 = back colour, 1 = text colour, 2 = pen. Any other value draws no icon.
         Select Case itemSelected
@@ -75,8 +75,8 @@ Public Class ColorButton
             Case 1 : API.DrawIconEx(hdcImg, 3, 1, IconTextColor.Handle.ToInt32, 16, 16, 0, 0, &H3)
             Case 2 : API.DrawIconEx(hdcImg, 3, 1, IconPen.Handle.ToInt32, 16, 16, 0, 0, &H3)
         End Select
-        Win.BitBlt(hdcImg, 26, 10, 5, 3, arrowBmp, 0, 0, 5, 3, 8913094)
-        Win.FillRectangle(hdcImg, 3, 15, 16, 3, iColor, iColor, False, 1)
+        DrawBitmapEx(hdcImg, 26, 10, 5, 3, arrowBmp, 0, 0, 5, 3, 8913094)
+        DrawGradient(hdcImg, 3, 15, 16, 3, iColor, iColor, False, 1)
         API.BitBlt(hdcButton, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcImg, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
         API.DeleteDC(hdcImg)
         e.Graphics.ReleaseHdc(hdcButton)
@@ -137,7 +137,7 @@ Public Class ColorButton
         Invalidate()
         Select Case TmpButton
             ' A click on the apply part raises Change without a new colour, so handlers read
-            ' BackColor.
+            ' SelectedColor.
             Case 2 : RaiseEvent Change(Me, New System.EventArgs)
             Case 3 : ShowColorList()
         End Select
@@ -238,12 +238,12 @@ Public Class ColorButton
         Dim xrow, xcol As Integer
         Dim hFont, hOldFont As IntPtr
         Dim rct As API.RECT
-        hdcImg = Win.CreateBufferDC(hdcButton, PictureBox1.ClientSize.Width, PictureBox1.ClientSize.Height)
-        Win.FillRectangle(hdcImg, 0, 0, PictureBox1.Width, PictureBox1.Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
-        Win.FillRectangle(hdcImg, 8, 8, 138, 18, 8421504, ColorTranslator.ToWin32(SystemColors.Control), True, 1)
+        hdcImg = CreateCompatibleBuffer(hdcButton, PictureBox1.ClientSize.Width, PictureBox1.ClientSize.Height)
+        DrawGradient(hdcImg, 0, 0, PictureBox1.Width, PictureBox1.Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
+        DrawGradient(hdcImg, 8, 8, 138, 18, 8421504, ColorTranslator.ToWin32(SystemColors.Control), True, 1)
         ' Converts 8 points to device pixels using the DC's vertical resolution. A negative
         ' height selects by character height.
-        hFont = API.CreateFont(-Win.MulDiv(8, API.GetDeviceCaps(hdcImg, 90), 72), 0, 0, 0, 400, 0, 0, 0, 1, 0, 0, 0, 48, "Tahoma")
+        hFont = API.CreateFont(-MulDiv(8, API.GetDeviceCaps(hdcImg, 90), 72), 0, 0, 0, 400, 0, 0, 0, 1, 0, 0, 0, 48, "Tahoma")
         hOldFont = API.SelectObject(hdcImg, hFont)
         API.SetRect(rct, 8, 8, 146, 26)
         API.SetBkMode(hdcImg, 1)
@@ -256,7 +256,7 @@ Public Class ColorButton
         API.DeleteObject(hOldFont)
         For xrow = 0 To 4
             For xcol = 0 To 7
-                Win.FillRectangle(hdcImg, 8 + (xcol * 18), 32 + (xrow * 18), 12, 12, 8421504, bColors(xrow, xcol), False, 1)
+                DrawGradient(hdcImg, 8 + (xcol * 18), 32 + (xrow * 18), 12, 12, 8421504, bColors(xrow, xcol), False, 1)
             Next xcol
         Next xrow
         If LeftButtonDown Then
@@ -340,10 +340,10 @@ Public Class ColorButton
     End Function
 #If IsOCX = True Then
     ''' <summary>
-    ''' Shadows the base Color property with a Win32 colour integer. Setting it neither repaints
+    ''' The selected colour as a Win32 colour integer. Setting it neither repaints
     ''' nor raises Change.
     ''' </summary>
-    Public Shadows Property BackColor() As Integer
+    Public Property SelectedColor() As Integer
         Get
             Return iColor
         End Get
@@ -352,7 +352,7 @@ Public Class ColorButton
         End Set
     End Property
 
-    Public Property Item() As Integer
+    Public Property Angle() As Integer
         Get
             Return itemSelected
         End Get

@@ -125,7 +125,7 @@ Public Class ToolBar
     ''' Width is ignored for separators, which always take 5 pixels. Example: a first button of
     ''' Width 23 covers x 6 to 29, and the next item starts at 29.
     ''' </summary>
-    Public Sub AddItem(ByVal Icon As Icon, ByVal Tip As String, ByVal Width As Integer, ByVal Separator As Boolean)
+    Public Sub InsertItem(ByVal Icon As Icon, ByVal Tip As String, ByVal Width As Integer, ByVal Separator As Boolean)
         Dim c As Integer
         c = Me.ItemCount
         ReDim Preserve Me.IconRegions(c)

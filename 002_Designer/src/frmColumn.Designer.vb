@@ -265,7 +265,6 @@ Partial Class frmColumn
         '
         'cmdOK
         '
-        Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.cmdOK.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.cmdOK.Location = New System.Drawing.Point(104, 304)
         Me.cmdOK.Name = "cmdOK"

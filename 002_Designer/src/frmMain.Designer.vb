@@ -104,8 +104,8 @@ Partial Public Class frmMain
     Friend WithEvents StatusBarPanel1 As System.Windows.Forms.StatusBarPanel
     Friend WithEvents StatusBarPanel2 As System.Windows.Forms.StatusBarPanel
     Friend WithEvents StatusBarPanel3 As System.Windows.Forms.StatusBarPanel
-    Friend WithEvents cboFontName As ComboBoxEx
-    Friend WithEvents cboFontSize As ComboBoxEx
+    Friend WithEvents cboFontName As System.Windows.Forms.ComboBox
+    Friend WithEvents cboFontSize As System.Windows.Forms.ComboBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Grid1 As FlexCell.Grid
     Friend WithEvents mnuExportToCSV As System.Windows.Forms.MenuItem
@@ -205,8 +205,8 @@ Partial Public Class frmMain
         Me.StatusBarPanel1 = New System.Windows.Forms.StatusBarPanel
         Me.StatusBarPanel2 = New System.Windows.Forms.StatusBarPanel
         Me.StatusBarPanel3 = New System.Windows.Forms.StatusBarPanel
-        Me.cboFontName = New ComboBoxEx
-        Me.cboFontSize = New ComboBoxEx
+        Me.cboFontName = New System.Windows.Forms.ComboBox
+        Me.cboFontSize = New System.Windows.Forms.ComboBox
         Me.Label1 = New System.Windows.Forms.Label
         Me.Grid1 = New FlexCell.Grid
         Me.mnuExportToCSV = New System.Windows.Forms.MenuItem

@@ -121,7 +121,7 @@ Partial Public Class frmMain
         ' Label1 is a 2-pixel 3D line at the top of the form. When it is shown, every toolbar
         ' control below it moves down by toolbar_top.
         Dim toolbar_top As Integer
-        If IsToolBar3Visible() Then
+        If IsXpThemeActive() Then
             Label1.Visible = True
             toolbar_top = 2
         Else
@@ -521,7 +521,7 @@ Partial Public Class frmMain
 
     Private Sub mnuProperty_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProperties.Click
         Dim dlg As New frmProperties
-        frmProperties.pGrid = Grid1
+        frmProperties.Grid = Grid1
         ' ShowDialog does not dispose a modal form when it closes, so it is disposed explicitly
         ' afterwards.
         dlg.ShowDialog()
@@ -535,8 +535,8 @@ Partial Public Class frmMain
         If Grid1.ActiveCell.Col < Grid1.FixedCols Then
             MsgBox("Please select a column first.", MsgBoxStyle.Exclamation)
         Else
-            Dim dlg As New frmColumnProperty
-            frmColumnProperty.pGrid = Grid1
+            Dim dlg As New frmColumn
+            frmColumn.fg = Grid1
             dlg.ShowDialog()
             dlg.Dispose()
             dlg = Nothing
@@ -569,7 +569,7 @@ Partial Public Class frmMain
 
 #Region " ToolBar Controls "
 
-    Private Sub ToolBar1_ItemClick(ByVal tlb As Object, ByVal e As ToolBar.ItemClickEventArgs) Handles ToolBar1.ItemClick
+    Private Sub ToolBar1_ItemClick(ByVal tlb As Object, ByVal e As ToolBar.ButtonClickEventArgs) Handles ToolBar1.Click
         ' The tooltip is cleared on click so that the last item's tip does not stay up after the
         ' action.
         tooltip1.SetToolTip(ToolBar1, "")
@@ -577,7 +577,7 @@ Partial Public Class frmMain
         ' e.Button is the zero-based insertion index from the constructor, and separators count as
         ' items. Cases 3, 6, 10, 13 and 18 are the separators and do nothing. Adding or removing a
         ' toolbar item shifts every later index, so this table must change with it.
-        Select Case e.Button
+        Select Case e.Index
             Case 0
                 Me.MenuItemNew_Click(Me, New EventArgs())
             Case 1
@@ -620,10 +620,10 @@ Partial Public Class frmMain
         End Select
     End Sub
 
-    Private Sub ToolBar2_ItemClick(ByVal tlb As Object, ByVal e As ToolBar.ItemClickEventArgs) Handles ToolBar2.ItemClick
+    Private Sub ToolBar2_ItemClick(ByVal tlb As Object, ByVal e As ToolBar.ButtonClickEventArgs) Handles ToolBar2.Click
         tooltip1.SetToolTip(ToolBar2, "")
 
-        Select Case e.Button
+        Select Case e.Index
             Case 1
                 ' The toggle reads only the active cell and writes the result to the whole
                 ' selection. If the active cell is bold and its neighbours are not, every selected
@@ -640,8 +640,8 @@ Partial Public Class frmMain
 
 #Region " Other Controls events "
 
-    Private Sub btnBorder_BorderStyleChanged(ByVal sender As System.Object, ByVal e As PopupBorder.BorderStyleChangedEventArgs) Handles btnBorder.BorderStyleChanged
-        Select Case e.Style
+    Private Sub btnBorder_BorderStyleChanged(ByVal sender As System.Object, ByVal e As PopupBorder.ClickEventArgs) Handles btnBorder.Clicked
+        Select Case e.m_value
             Case 0
                 ' Style 0 clears all eight edges, including both diagonals. The other styles add
                 ' edges without clearing existing ones.
@@ -683,8 +683,8 @@ Partial Public Class frmMain
     ''' Styles 0 to 8 run Left, Center, Right, each in Top, Center, Bottom order, so style = 3 *
     ''' horizontal + vertical. For example, 5 is CenterBottom.
     ''' </summary>
-    Private Sub btnAlign_AlignStyleChanged(ByVal sender As System.Object, ByVal e As PopupAlign.AlignStyleChangedEventArgs) Handles btnAlign.AlignStyleChanged
-        Select Case e.Style
+    Private Sub btnAlign_AlignStyleChanged(ByVal sender As System.Object, ByVal e As PopupAlign.ClickEventArgs) Handles btnAlign.Click
+        Select Case e.ClickValue
             Case 0
                 Grid1.Selection.Alignment = FlexCell.Grid.AlignmentEnum.LeftTop
             Case 1
@@ -706,11 +706,11 @@ Partial Public Class frmMain
         End Select
     End Sub
 
-    Private Sub btnBackColor_SelectedColorChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBackColor.SelectedColorChanged
+    Private Sub btnBackColor_SelectedColorChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBackColor.Change
         Grid1.Selection.BackColor = System.Drawing.ColorTranslator.FromWin32(btnBackColor.SelectedColor)
     End Sub
 
-    Private Sub btnForeColor_SelectedColorChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnForeColor.SelectedColorChanged
+    Private Sub btnForeColor_SelectedColorChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnForeColor.Change
         Grid1.Selection.ForeColor = System.Drawing.ColorTranslator.FromWin32(btnForeColor.SelectedColor)
     End Sub
 
@@ -728,12 +728,12 @@ Partial Public Class frmMain
     ''' A ToolTip holds one text per control, so the whole toolbar shares one tip. It is replaced
     ''' each time the pointer reports a different item.
     ''' </summary>
-    Private Sub OnToolBar1Tips(ByVal sender As System.Object, ByVal e As ToolBar.TipsEventArgs) Handles ToolBar1.OnTips
-        tooltip1.SetToolTip(ToolBar1, e.TIP)
+    Private Sub OnToolBar1Tips(ByVal sender As System.Object, ByVal e As ToolBar.ToolTipEventArgs) Handles ToolBar1.ToolTip
+        tooltip1.SetToolTip(ToolBar1, e.Text)
     End Sub
 
-    Private Sub OnToolBar2Tips(ByVal sender As System.Object, ByVal e As ToolBar.TipsEventArgs) Handles ToolBar2.OnTips
-        tooltip1.SetToolTip(ToolBar2, e.TIP)
+    Private Sub OnToolBar2Tips(ByVal sender As System.Object, ByVal e As ToolBar.ToolTipEventArgs) Handles ToolBar2.ToolTip
+        tooltip1.SetToolTip(ToolBar2, e.Text)
     End Sub
 
     Private Sub cboFontName_SelectIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboFontName.SelectedIndexChanged
