@@ -143,5 +143,29 @@ namespace CSDemo.Tests
 				Assert.Single(Ui.Messages);
 			});
 		}
+	
+		[Fact]
+		public void Demo2SamplesOpenAndEditMenuChangesTheSelection()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.Click(form, "mnuFLXSample");
+				Assert.Equal("Quarterly Sales Report", grid.Cell(1, 1).Text);
+				Assert.True(grid.Range(1, 1, 1, 5).MergeCells);
+				grid.Range(4, 1, 5, 2).SelectCells();
+				Ui.Click(form, "mnuInsertRow");
+				Assert.Equal("North", grid.Cell(6, 1).Text);
+				Assert.Equal("", grid.Cell(4, 1).Text);
+				Ui.Click(form, "mnuMerge");
+				Assert.True(grid.Range(4, 1, 5, 2).MergeCells);
+				Ui.Click(form, "mnuUnmerge");
+				Assert.False(grid.Range(4, 1, 5, 2).MergeCells);
+				Ui.Click(form, "mnuXMLSample");
+				Assert.Equal("Region", grid.Cell(3, 1).Text);
+				Assert.False(grid.Range(1, 1, 1, 5).MergeCells);
+			});
+		}
 	}
 }
