@@ -38,4 +38,11 @@ Public Class UninstallTests
         Start("/SetInstallationDate")
         Assert.Equal(first, IO.File.ReadAllText(file))
     End Sub
+    ''' <summary>Its kernel32 and COM steps are not on this machine; the start ends normally and
+    ''' writes nothing.</summary>
+    <Fact>
+    Public Sub GacSwitchRunsToItsEnd()
+        Start("/GAC")
+        Assert.Empty(Directory.GetFiles(Dir))
+    End Sub
 End Class
