@@ -48,6 +48,165 @@ namespace CSDemo.Tests
 			});
 		}
 
+		// Demo1 hides column 0, so column 1 starts at x 0; the columns are 100, 90, 70, 90, 100 wide.
+		[Fact]
+		public void Demo1ComboCheckBoxAndCalendarCellsTakeAUsersPick()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("1");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.Click(form, "mnuAddData");
+				Ui.ClickAt(grid, 150, 30);
+				var combo = (ComboBox)grid.Editor;
+				Assert.Equal(6, combo.Items.Count);
+				combo.SelectedIndex = 2;
+				Ui.Raise(combo, "OnSelectionChangeCommitted", System.EventArgs.Empty);
+				Assert.Equal("Face", grid.Cell(1, 2).Text);
+				Ui.ClickAt(grid, 220, 30);
+				Assert.Equal("0", grid.Cell(1, 3).Text);
+				Ui.Raise(grid, "OnKeyDown", new KeyEventArgs(Keys.Space));
+				Assert.Equal("1", grid.Cell(1, 3).Text);
+				Ui.ClickAt(grid, 300, 30);
+				var picker = (DateTimePicker)grid.Editor;
+				Assert.Equal(new System.DateTime(2004, 12, 25), picker.Value.Date);
+				picker.Value = new System.DateTime(2005, 1, 31);
+				Ui.Raise(picker, "OnCloseUp", System.EventArgs.Empty);
+				Assert.Equal("2005-01-31", grid.Cell(1, 4).Text);
+			});
+		}
+
+		[Fact]
+		public void Demo1ButtonCellTakesTheChosenFileAndCancelLeavesIt()
+		{
+			string chosen = typeof(DemoTests).Assembly.Location;
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("1");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.Click(form, "mnuAddData");
+				Ui.ClickAt(grid, 445, 30);
+				Assert.Equal("C:\\Readme.txt", grid.Cell(1, 5).Text);
+				Ui.Answer = Ui.File(chosen);
+				Ui.ClickAt(grid, 445, 30);
+				Assert.Equal(chosen, grid.Cell(1, 5).Text);
+			});
+		}
+
+		[Fact]
+		public void Demo1HyperLinkCellOpensItsAddress()
+		{
+			string log = System.IO.Path.GetTempFileName();
+			string browser = System.IO.Path.GetFullPath("../../../../../stubs/bin/browser");
+			System.Environment.SetEnvironmentVariable("BROWSER", browser);
+			System.Environment.SetEnvironmentVariable("BROWSER_LOG", log);
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("1");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.Click(form, "mnuAddData");
+				Ui.ClickAt(grid, 500, 50);
+			});
+			for (int i = 0; i < 50 && System.IO.File.ReadAllText(log) == ""; i++) System.Threading.Thread.Sleep(100);
+			Assert.Equal("http://www.sample.example/cn\n", System.IO.File.ReadAllText(log));
+		}
+
+		static bool Any(System.Drawing.Bitmap b, System.Drawing.Rectangle area, System.Func<System.Drawing.Color, bool> test)
+		{
+			for (int x = area.Left; x < area.Right; x++)
+				for (int y = area.Top; y < area.Bottom; y++)
+					if (test(b.GetPixel(x, y))) return true;
+			return false;
+		}
+
+		static int LeftmostInk(System.Drawing.Bitmap b)
+		{
+			for (int x = 0; x < b.Width; x++)
+				for (int y = 0; y < b.Height; y++)
+					if (b.GetPixel(x, y).GetBrightness() < 0.9f && b.GetPixel(x, y).A > 0) return x;
+			return -1;
+		}
+
+		[Fact]
+		public void Demo11DrawsGradientTextAndProgressBarsItselfAndColumn1ThroughTheGrid()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("11");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				var shot = Ui.Snapshot(grid);
+				int x0 = grid.Column(0).Width, y = grid.Row(0).Height, h = grid.Row(1).Height;
+				System.Func<int, System.Drawing.Rectangle> cell = c => new System.Drawing.Rectangle(x0 + 120 * (c - 1) + 1, y + 1, c < 4 ? 118 : shot.Width - x0 - 362, h - 2);
+				System.Func<System.Drawing.Color, bool> black = p => p.R < 60 && p.G < 60 && p.B < 60;
+				Assert.True(Any(shot, cell(1), black));
+				Assert.True(Any(shot, cell(2), p => p.R > 200 && p.G < 200 && p.B < 60));
+				Assert.False(Any(shot, cell(2), black));
+				Assert.False(Any(shot, cell(3), black));
+				Assert.True(Any(shot, cell(4), p => p.ToArgb() == System.Drawing.Color.Gold.ToArgb()));
+				Assert.True(Any(shot, cell(4), black));
+			});
+		}
+
+		[Fact]
+		public void Demo5EditRecoloursTheValueAndRedrawsTheCharts()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("5");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Assert.Equal(System.Drawing.Color.Blue, grid.Cell(3, 2).ForeColor);
+				Assert.NotEqual(System.Drawing.Color.Blue, grid.Cell(3, 3).ForeColor);
+				int top = 0;
+				for (int r = 0; r < 6; r++) top += grid.Row(r).Height;
+				var chart = new System.Drawing.Rectangle(grid.Column(0).Width, top, 490, 200);
+				var before = Ui.Snapshot(grid);
+				Assert.True(Any(before, chart, p => p.GetBrightness() < 0.9f));
+				Ui.ClickCell(grid, 3, 3);
+				Ui.Type(grid, "300");
+				Assert.Equal(System.Drawing.Color.Blue, grid.Cell(3, 3).ForeColor);
+				Ui.ClickCell(grid, 3, 2);
+				Ui.Type(grid, "10");
+				Assert.Equal(System.Drawing.Color.Black, grid.Cell(3, 2).ForeColor);
+				var after = Ui.Snapshot(grid);
+				Assert.True(Differs(before, after, chart));
+			});
+		}
+
+		static bool Differs(System.Drawing.Bitmap a, System.Drawing.Bitmap b, System.Drawing.Rectangle area)
+		{
+			for (int x = area.Left; x < area.Right; x++)
+				for (int y = area.Top; y < area.Bottom; y++)
+					if (a.GetPixel(x, y) != b.GetPixel(x, y)) return true;
+			return false;
+		}
+
+		[Fact]
+		public void Demo5PreviewHoldsRows1To37CentredOnOnePage()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("5");
+				var pages = Ui.PreviewPages(form, "mnuPrintPreview");
+				Assert.Single(pages);
+				Assert.InRange(LeftmostInk(pages[0]), (pages[0].Width - 490) / 2 - 2, (pages[0].Width - 490) / 2 + 2);
+			});
+		}
+
+		[Fact]
+		public void Demo6DocumentIsLockedAndItsPreviewCentred()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("6");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.ClickCell(grid, 14, 3);
+				Ui.Type(grid, "x");
+				Assert.Equal("Images", grid.Cell(14, 3).Text);
+				var pages = Ui.PreviewPages(form, "mnuPrintPreview");
+				Assert.InRange(LeftmostInk(pages[0]), (pages[0].Width - 568) / 2 - 2, (pages[0].Width - 568) / 2 + 2);
+			});
+		}
+
 		[Fact]
 		public void Demo7TotalComesFromGetCellTextAndFollowsAnEdit()
 		{
@@ -124,6 +283,223 @@ namespace CSDemo.Tests
 				cmd.Parameters.AddWithValue("@id", 1);
 				Assert.Equal("Green Tea", cmd.ExecuteScalar());
 			}
+		}
+
+		[Fact]
+		public void Demo10FailedSaveShowsTheErrorAndKeepsTheChange()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("10");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				// ProductID 2 is already taken: the update breaks the primary key.
+				Ui.ClickCell(grid, 1, 1);
+				Ui.Type(grid, "2");
+				Ui.Click(form, "mnuSave");
+				Assert.Contains("UNIQUE", Ui.Messages[0]);
+				Assert.Equal("2", grid.Cell(1, 1).Text);
+				form.Close();
+			});
+		}
+
+		[Fact]
+		public void Demo2PropertiesMenuFormatsTheSelection()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				grid.Range(2, 2, 3, 3).SelectCells();
+				var plain = Ui.Snapshot(grid);
+				Ui.Click(form, "mnuBorder_OutsideThick");
+				var framed = Ui.Snapshot(grid);
+				int x = grid.Column(0).Width + grid.Column(1).Width, y = grid.Row(0).Height + grid.Row(1).Height;
+				var edge = new System.Drawing.Rectangle(x - 1, y + 5, 3, 10);
+				Assert.True(Any(framed, edge, p => p.GetBrightness() < 0.2f));
+				Ui.Click(form, "mnuBorder_None");
+				Assert.False(Differs(plain, Ui.Snapshot(grid), edge));
+				Ui.Click(form, "mnuAlign_RightBottom");
+				Assert.Equal(FlexCell.Grid.AlignmentEnum.RightBottom, grid.Cell(3, 3).Alignment);
+				Ui.Answer = Ui.Pick<ColorDialog>(d => d.Color = System.Drawing.Color.Red);
+				Ui.Click(form, "mnuBackColor");
+				Assert.Equal(System.Drawing.Color.Red.ToArgb(), grid.Cell(3, 3).BackColor.ToArgb());
+				Ui.Answer = Ui.Pick<FontDialog>(d => d.Font = new System.Drawing.Font(d.Font.FontFamily, 14));
+				Ui.Click(form, "mnuFont");
+				Assert.Equal(14, grid.Cell(2, 2).Font.Size);
+				Ui.Click(form, "mnuMask_Digital");
+				Ui.ClickCell(grid, 2, 2);
+				Ui.Type(grid, "1a2");
+				Assert.Equal("12", grid.Cell(2, 2).Text);
+				grid.Range(2, 2, 3, 3).SelectCells();
+				Ui.Click(form, "mnuLock");
+				Ui.ClickCell(grid, 2, 3);
+				Ui.Type(grid, "7");
+				Assert.Equal("", grid.Cell(2, 3).Text);
+				grid.Range(2, 2, 3, 3).SelectCells();
+				Ui.Click(form, "mnuType_CheckBox");
+				Ui.Click(form, "mnuUnlock");
+				Ui.ClickCell(grid, 2, 3);
+				Assert.Equal("1", grid.Cell(2, 3).Text);
+			});
+		}
+
+		[Fact]
+		public void Demo2EditMenuMovesClearsAndHidesCells()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.ClickCell(grid, 1, 1);
+				Ui.Type(grid, "a");
+				grid.Range(1, 1, 2, 1).SelectCells();
+				Ui.Click(form, "mnuCopyData");
+				grid.Range(1, 2, 1, 2).SelectCells();
+				Ui.Click(form, "mnuPasteData");
+				Assert.Equal("a", grid.Cell(1, 2).Text);
+				grid.Range(1, 1, 1, 1).SelectCells();
+				Ui.Click(form, "mnuCutData");
+				Assert.Equal("", grid.Cell(1, 1).Text);
+				grid.Range(3, 3, 3, 3).SelectCells();
+				Ui.Click(form, "mnuPasteData");
+				Assert.Equal("a", grid.Cell(3, 3).Text);
+				grid.Cell(3, 3).BackColor = System.Drawing.Color.Red;
+				Ui.Click(form, "mnuClearText");
+				Assert.Equal("", grid.Cell(3, 3).Text);
+				Assert.Equal(System.Drawing.Color.Red, grid.Cell(3, 3).BackColor);
+				Ui.Click(form, "mnuClearFormat");
+				Assert.NotEqual(System.Drawing.Color.Red, grid.Cell(3, 3).BackColor);
+				grid.Range(1, 1, 1, 1).SelectCells();
+				Ui.Click(form, "mnuInsertCol");
+				Assert.Equal("a", grid.Cell(1, 3).Text);
+				Ui.Click(form, "mnuDeleteCol");
+				Ui.Click(form, "mnuDeleteRow");
+				Assert.Equal("", grid.Cell(1, 2).Text);
+				grid.Range(2, 2, 3, 3).SelectCells();
+				Ui.Click(form, "mnuHideRow");
+				Ui.Click(form, "mnuHideCol");
+				Assert.False(grid.Row(3).Visible);
+				Assert.False(grid.Column(2).Visible);
+				Ui.Click(form, "mnuClearAll");
+				Ui.Click(form, "mnuAbout");
+				Assert.Equal("This is a simple report form designer.", Ui.Messages[0]);
+			});
+		}
+
+		/// <summary>Types a small document into Demo2 and writes it with a File menu item, the dialog
+		/// answered with a new file of the given extension.</summary>
+		static string Demo2Writes(string menuItem, string extension)
+		{
+			string path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.Guid.NewGuid() + extension);
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.ClickCell(grid, 1, 1);
+				Ui.Type(grid, "Tom");
+				Ui.ClickCell(grid, 1, 2);
+				Ui.Type(grid, "a,b");
+				grid.Range(2, 1, 2, 2).SelectCells();
+				Ui.Click(form, "mnuMerge");
+				Ui.Answer = Ui.File(path);
+				Ui.Click(form, menuItem);
+			});
+			return path;
+		}
+
+		[Fact]
+		public void Demo2SaveNewAndOpenGiveBackTheDocument()
+		{
+			string path = Demo2Writes("mnuSaveFile", ".flx");
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.Click(form, "mnuOpenFile");
+				Assert.Equal("", grid.Cell(1, 1).Text);
+				Ui.Answer = Ui.File(path);
+				Ui.Click(form, "mnuOpenFile");
+				Assert.Equal("Tom", grid.Cell(1, 1).Text);
+				Assert.True(grid.Range(2, 1, 2, 2).MergeCells);
+				Ui.Click(form, "mnuNewFile");
+				Assert.Equal("", grid.Cell(1, 1).Text);
+				Assert.False(grid.Range(2, 1, 2, 2).MergeCells);
+			});
+		}
+
+		[Fact]
+		public void Demo2ExportToExcelWritesAWorkbookWithTheFixedCells()
+		{
+			string path = Demo2Writes("mnuExportToExcel", ".xls");
+			using (var file = System.IO.File.OpenRead(path))
+			{
+				var sheet = new NPOI.HSSF.UserModel.HSSFWorkbook(file).GetSheetAt(0);
+				Assert.Equal("Tom", sheet.GetRow(1).GetCell(1).StringCellValue);
+				Assert.Equal("a,b", sheet.GetRow(1).GetCell(2).StringCellValue);
+				Assert.Equal("B3:C3", sheet.GetMergedRegion(0).FormatAsString());
+			}
+		}
+
+		[Fact]
+		public void Demo2ExportToCSVQuotesTextsWithCommas()
+		{
+			string path = Demo2Writes("mnuExportToCSV", ".csv");
+			Assert.StartsWith("Tom,\"a,b\",", System.IO.File.ReadAllLines(path)[0]);
+		}
+
+		[Fact]
+		public void Demo2ExportToHTMLWritesATableWithTheMerge()
+		{
+			string html = System.IO.File.ReadAllText(Demo2Writes("mnuExportToHTML", ".html"));
+			Assert.Contains(">Tom<", html);
+			Assert.Contains("colspan=\"2\"", html);
+		}
+
+		[Fact]
+		public void Demo2ExportToXMLLoadsBack()
+		{
+			string path = Demo2Writes("mnuExportToXML", ".xml");
+			Assert.Contains("Tom", System.IO.File.ReadAllText(path));
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.Answer = Ui.File(path);
+				Ui.Click(form, "mnuLoadFromXML");
+				Assert.Equal("a,b", grid.Cell(1, 2).Text);
+			});
+		}
+
+		[Fact]
+		public void Demo2PrintsThroughPageSetupPreviewAndThePdfPrinter()
+		{
+			string folder = System.IO.Path.Combine(System.Environment.GetEnvironmentVariable("HOME"), "PDF");
+			var start = System.DateTime.Now.AddSeconds(-1);
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				Ui.ClickCell(grid, 1, 1);
+				Ui.Type(grid, "Printed");
+				object dialog = null;
+				Ui.Answer = f => { dialog = f.GetType().GetField("owner", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(f); return DialogResult.Cancel; };
+				Ui.Click(form, "mnuPageSetup");
+				Assert.IsType<PageSetupDialog>(dialog);
+				Assert.Equal(2, Ui.PreviewPages(form, "mnuPrintPreview").Count);
+				Ui.Click(form, "mnuPrint");
+				Assert.Empty(Ui.Messages);
+			});
+			string pdf = null;
+			for (int i = 0; i < 100 && pdf == null; i++)
+			{
+				System.Threading.Thread.Sleep(200);
+				if (System.IO.Directory.Exists(folder))
+					foreach (var f in new System.IO.DirectoryInfo(folder).GetFiles("*.pdf"))
+						if (f.LastWriteTime >= start && f.Length > 0) pdf = f.FullName;
+			}
+			Assert.NotNull(pdf);
+			var text = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("pdftotext", "\"" + pdf + "\" -") { RedirectStandardOutput = true, UseShellExecute = false });
+			Assert.Contains("Printed", text.StandardOutput.ReadToEnd());
 		}
 
 		[Fact]

@@ -74,7 +74,70 @@ namespace CSDemo.Tests
 		/// <summary>Raises a control's protected input handler (OnMouseDown, OnKeyPress, ...).</summary>
 		public static void Raise(Control c, string handler, EventArgs e)
 		{
-			typeof(Control).GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(c, new object[] { e });
+			c.GetType().GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(c, new object[] { e });
+			Application.DoEvents();
+		}
+
+		/// <summary>Answers a file dialog as a user does: types the path and presses Open or Save.</summary>
+		public static Func<Form, DialogResult> File(string path)
+		{
+			return f =>
+			{
+				foreach (Control c in f.Controls)
+				{
+					var box = c as ComboBox;
+					if (box != null && box.GetType() == typeof(ComboBox) && box.DropDownStyle == ComboBoxStyle.DropDown) box.Text = path;
+					if (c is Button && (c.Text == "Open" || c.Text == "Save")) f.BeginInvoke(new MethodInvoker(((Button)c).PerformClick));
+				}
+				return DialogResult.None;
+			};
+		}
+
+		/// <summary>Clicks the middle of a cell, counting the visible rows and columns before it.</summary>
+		public static void ClickCell(FlexCell.Grid grid, int row, int col)
+		{
+			int x = 0, y = 0;
+			for (int c = 0; c < col; c++) if (grid.Column(c).Visible) x += grid.Column(c).Width;
+			for (int r = 0; r < row; r++) if (grid.Row(r).Visible) y += grid.Row(r).Height;
+			ClickAt(grid, x + grid.Column(col).Width / 2, y + grid.Row(row).Height / 2);
+		}
+
+		/// <summary>Pages of the print preview the form opens, drawn again through its document.</summary>
+		public static List<System.Drawing.Bitmap> PreviewPages(Form form, string menuItem)
+		{
+			var pages = new List<System.Drawing.Bitmap>();
+			Answer = f =>
+			{
+				var doc = ((PrintPreviewDialog)f).Document;
+				var preview = new System.Drawing.Printing.PreviewPrintController();
+				doc.PrintController = preview;
+				doc.Print();
+				foreach (var page in preview.GetPreviewPageInfo()) pages.Add(new System.Drawing.Bitmap(page.Image));
+				return DialogResult.Cancel;
+			};
+			Click(form, menuItem);
+			return pages;
+		}
+
+		/// <summary>Answers a colour or font dialog: sets its value and presses OK.</summary>
+		public static Func<Form, DialogResult> Pick<T>(Action<T> set) where T : CommonDialog
+		{
+			return f =>
+			{
+				set((T)f.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f));
+				foreach (Control c in f.Controls)
+					if (c is Button && c.Text == "OK") f.BeginInvoke(new MethodInvoker(((Button)c).PerformClick));
+				return DialogResult.None;
+			};
+		}
+
+		/// <summary>Paints the control into a bitmap through its own OnPaint.</summary>
+		public static System.Drawing.Bitmap Snapshot(Control c)
+		{
+			var bmp = new System.Drawing.Bitmap(c.Width, c.Height);
+			using (var g = System.Drawing.Graphics.FromImage(bmp))
+				Raise(c, "OnPaint", new PaintEventArgs(g, c.ClientRectangle));
+			return bmp;
 		}
 
 		public static void ClickAt(Control c, int x, int y)

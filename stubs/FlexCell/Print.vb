@@ -6,7 +6,7 @@
 Imports System.Drawing.Printing
 
 Partial Public Class Grid
-    Private m_Pages As List(Of Rectangle), m_Page As Integer
+    Private m_Pages As List(Of Rectangle), m_Page As Integer, m_ToPrinter As Boolean
 
     Private Function PrintDocument() As PrintDocument
         Dim doc As PrintDocument = m_PageSetup.Document
@@ -36,7 +36,12 @@ Partial Public Class Grid
     Public Sub Print()
         Dim doc As PrintDocument = PrintDocument()
         doc.PrintController = New StandardPrintController()
-        doc.Print()
+        m_ToPrinter = True
+        Try
+            doc.Print()
+        Finally
+            m_ToPrinter = False
+        End Try
     End Sub
 
     Private Sub OnBeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs)
@@ -77,6 +82,9 @@ Partial Public Class Grid
     End Function
 
     Private Sub OnPrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Mono's printer graphics places text in points but shapes in hundredths of an inch, and drops
+        ' text laid out in a rectangle; in points scaled to hundredths both agree.
+        If m_ToPrinter Then e.Graphics.PageUnit = GraphicsUnit.Point : e.Graphics.PageScale = 0.72F
         Dim area As Rectangle = Margins(e.PageBounds)
         If m_Pages Is Nothing Then m_Pages = Paginate(area)
         If m_Pages.Count = 0 Then Return
