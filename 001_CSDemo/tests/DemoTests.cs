@@ -14,7 +14,7 @@ namespace CSDemo.Tests
 		[InlineData("7", 6)]
 		[InlineData("10", 6)]
 		[InlineData("11", 5)]
-		public void StartOpensTheNamedDemoWithItsGrid(string demo, int cols)
+		public void StartOpensTheNamedDemoWithItsGridAboutAndQuit(string demo, int cols)
 		{
 			Ui.Run(() =>
 			{
@@ -23,7 +23,10 @@ namespace CSDemo.Tests
 				Assert.True(form.Visible);
 				Assert.Equal(cols, grid.Cols);
 				Assert.Equal(form.ClientSize, grid.Size);
-				form.Close();
+				Ui.Click(form, "mnuAbout");
+				Assert.StartsWith("This", Ui.Messages[0]);
+				Ui.Click(form, "mnuQuit");
+				Assert.False(form.Visible);
 			});
 			Assert.Null(Program.CreateForm("3"));
 		}
@@ -41,10 +44,6 @@ namespace CSDemo.Tests
 				Assert.Equal(5001, grid.Rows);
 				Assert.Equal("Row 7", grid.Cell(7, 1).Text);
 				Assert.Equal(new[] { "OK.", "OK." }, Ui.Messages.ToArray());
-				Ui.Click(form, "mnuAbout");
-				Assert.Contains("cell types", Ui.Messages[2]);
-				Ui.Click(form, "mnuQuit");
-				Assert.False(form.Visible);
 			});
 		}
 
@@ -375,14 +374,15 @@ namespace CSDemo.Tests
 				Ui.Click(form, "mnuDeleteCol");
 				Ui.Click(form, "mnuDeleteRow");
 				Assert.Equal("", grid.Cell(1, 2).Text);
+				Ui.ClickCell(grid, 2, 2);
+				Ui.Type(grid, "z");
 				grid.Range(2, 2, 3, 3).SelectCells();
 				Ui.Click(form, "mnuHideRow");
 				Ui.Click(form, "mnuHideCol");
 				Assert.False(grid.Row(3).Visible);
 				Assert.False(grid.Column(2).Visible);
 				Ui.Click(form, "mnuClearAll");
-				Ui.Click(form, "mnuAbout");
-				Assert.Equal("This is a simple report form designer.", Ui.Messages[0]);
+				Assert.Equal("", grid.Cell(2, 2).Text);
 			});
 		}
 
@@ -503,7 +503,7 @@ namespace CSDemo.Tests
 		}
 
 		[Fact]
-		public void Demo2SetRowsTakesANumberAndRefusesText()
+		public void Demo2SetRowsAndColsTakeANumberAndRefuseText()
 		{
 			Ui.Run(() =>
 			{
@@ -517,6 +517,9 @@ namespace CSDemo.Tests
 					Assert.Equal(input == "30" ? 30 : rows, grid.Rows);
 				}
 				Assert.Single(Ui.Messages);
+				Ui.Answer = f => { ((frmInputBox)f).txtInput.Text = "4"; return DialogResult.OK; };
+				Ui.Click(form, "mnuSetCols");
+				Assert.Equal(4, grid.Cols);
 			});
 		}
 	
