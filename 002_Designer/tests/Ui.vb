@@ -58,7 +58,7 @@ Module Ui
     End Function
 
     Public Sub Raise(ByVal c As Control, ByVal handler As String, ByVal e As EventArgs)
-        GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {e})
+        c.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {e})
         Application.DoEvents()
     End Sub
 
@@ -66,4 +66,51 @@ Module Ui
         Raise(c, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
         Raise(c, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
     End Sub
+
+    ''' <summary>Answers a file dialog as a user does: types the path and presses Open or Save.</summary>
+    Public Function File(ByVal path As String) As Func(Of Form, DialogResult)
+        Return Function(f)
+                   For Each c As Control In f.Controls
+                       Dim box As ComboBox = TryCast(c, ComboBox)
+                       If box IsNot Nothing AndAlso box.GetType() Is GetType(ComboBox) AndAlso box.DropDownStyle = ComboBoxStyle.DropDown Then box.Text = path
+                       If TypeOf c Is Button AndAlso (c.Text = "Open" OrElse c.Text = "Save") Then f.BeginInvoke(New MethodInvoker(AddressOf CType(c, Button).PerformClick))
+                   Next
+                   Return DialogResult.None
+               End Function
+    End Function
+
+    ''' <summary>Clicks the middle of a cell, counting the visible rows and columns before it.</summary>
+    Public Sub ClickCell(ByVal grid As FlexCell.Grid, ByVal row As Integer, ByVal col As Integer)
+        Dim x, y As Integer
+        For c As Integer = 0 To col - 1
+            If grid.Column(c).Visible Then x += grid.Column(c).Width
+        Next
+        For r As Integer = 0 To row - 1
+            If grid.Row(r).Visible Then y += grid.Row(r).Height
+        Next
+        ClickAt(grid, x + grid.Column(col).Width \ 2, y + grid.Row(row).Height \ 2)
+    End Sub
+
+    ''' <summary>Types text into the grid's active cell and presses Enter, as a user does.</summary>
+    Public Sub Type(ByVal grid As FlexCell.Grid, ByVal text As String)
+        For Each ch As Char In text
+            If grid.Editor Is Nothing Then
+                Raise(grid, "OnKeyPress", New KeyPressEventArgs(ch))
+            Else
+                Dim k As New KeyPressEventArgs(ch)
+                Raise(grid.Editor, "OnKeyPress", k)
+                If Not k.Handled Then CType(grid.Editor, TextBox).AppendText(k.KeyChar.ToString())
+            End If
+        Next
+        If grid.Editor IsNot Nothing Then Raise(grid.Editor, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+    End Sub
+
+    ''' <summary>Paints the control into a bitmap through its own OnPaint.</summary>
+    Public Function Snapshot(ByVal c As Control) As Bitmap
+        Dim bmp As New Bitmap(c.Width, c.Height)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            Raise(c, "OnPaint", New PaintEventArgs(g, c.ClientRectangle))
+        End Using
+        Return bmp
+    End Function
 End Module
