@@ -287,21 +287,16 @@ Partial Public Class Grid
 
     Friend Sub InsertRows(ByVal at As Integer, ByVal n As Integer)
         For i As Integer = 1 To n : RowList.Insert(at, New RowData()) : Next
-        For Each m As MergeArea In Merges
-            If m.R1 >= at Then m.R1 += n
-            If m.R2 >= at Then m.R2 += n
-        Next
+        ShiftMerges(True, at, n)
         Redraw()
     End Sub
 
+    ''' <summary>Deletes up to n rows from at; one row below the fixed rows always stays.</summary>
     Friend Sub DeleteRows(ByVal at As Integer, ByVal n As Integer)
-        n = Math.Min(n, RowList.Count - at - 1)
+        n = Math.Min(n, Math.Min(RowList.Count - at, RowList.Count - m_FixedRows - 1))
         If n <= 0 Then Return
         RowList.RemoveRange(at, n)
-        Merges.RemoveAll(Function(m) m.R2 >= at AndAlso m.R1 < at + n)
-        For Each m As MergeArea In Merges
-            If m.R1 >= at + n Then m.R1 -= n : m.R2 -= n
-        Next
+        ShiftMerges(True, at, -n)
         SetSize(RowList.Count, ColList.Count)
     End Sub
 
@@ -310,25 +305,35 @@ Partial Public Class Grid
         For Each rd As RowData In RowList
             If rd.Cells.Count > at Then rd.Cells.InsertRange(at, New CellData(n - 1) {})
         Next
-        For Each m As MergeArea In Merges
-            If m.C1 >= at Then m.C1 += n
-            If m.C2 >= at Then m.C2 += n
-        Next
+        ShiftMerges(False, at, n)
         Redraw()
     End Sub
 
+    ''' <summary>Deletes up to n columns from at; one column right of the fixed columns always stays.</summary>
     Friend Sub DeleteCols(ByVal at As Integer, ByVal n As Integer)
-        n = Math.Min(n, ColList.Count - at - 1)
+        n = Math.Min(n, Math.Min(ColList.Count - at, ColList.Count - m_FixedCols - 1))
         If n <= 0 Then Return
         ColList.RemoveRange(at, n)
         For Each rd As RowData In RowList
             If rd.Cells.Count > at Then rd.Cells.RemoveRange(at, Math.Min(n, rd.Cells.Count - at))
         Next
-        Merges.RemoveAll(Function(m) m.C2 >= at AndAlso m.C1 < at + n)
-        For Each m As MergeArea In Merges
-            If m.C1 >= at + n Then m.C1 -= n : m.C2 -= n
-        Next
+        ShiftMerges(False, at, -n)
         SetSize(RowList.Count, ColList.Count)
+    End Sub
+
+    ''' <summary>Moves the merges at or past at by n rows (or columns): n inserted, or -n deleted,
+    ''' which first drops the merges that reach into the deleted ones.</summary>
+    Private Sub ShiftMerges(ByVal byRow As Boolean, ByVal at As Integer, ByVal n As Integer)
+        If n < 0 Then Merges.RemoveAll(Function(m) If(byRow, m.R2 >= at AndAlso m.R1 < at - n, m.C2 >= at AndAlso m.C1 < at - n))
+        For Each m As MergeArea In Merges
+            If byRow Then
+                If m.R1 >= at Then m.R1 += n
+                If m.R2 >= at Then m.R2 += n
+            Else
+                If m.C1 >= at Then m.C1 += n
+                If m.C2 >= at Then m.C2 += n
+            End If
+        Next
     End Sub
 
     ''' <summary>Stored text, or what a GetCellText handler supplies for the cell.</summary>
@@ -542,34 +547,29 @@ Partial Public Class Grid
     ''' functions give (the screen's or a printed page's).</summary>
     Friend Sub Render(ByVal g As Graphics, ByVal rows As List(Of Integer), ByVal cols As List(Of Integer), ByVal colX As Func(Of Integer, Integer), ByVal rowY As Func(Of Integer, Integer), ByVal colW As Func(Of Integer, Integer), ByVal printing As Boolean)
         Dim drawn As New HashSet(Of MergeArea)
+        Dim sel As Global.FlexCell.Range = Selection
         For Each r As Integer In rows
             For Each c As Integer In cols
                 Dim m As MergeArea = FindMerge(r, c)
                 If m Is Nothing Then m = New MergeArea(r, c, r, c) Else If Not drawn.Add(m) Then Continue For
                 Dim rc As Rectangle = Rectangle.FromLTRB(colX(m.C1), rowY(m.R1), colX(m.C2) + colW(m.C2), rowY(m.R2) + RowH(m.R2))
-                DrawCell(g, m.R1, m.C1, rc, printing)
+                DrawCell(g, m.R1, m.C1, rc, printing, sel)
                 DrawBorders(g, m, rc, colX, rowY, colW)
             Next
         Next
     End Sub
 
-    Private Function InSelection(ByVal r As Integer, ByVal c As Integer) As Boolean
-        Dim s As Global.FlexCell.Range = Selection
-        Return r >= s.FirstRow AndAlso r <= s.LastRow AndAlso c >= s.FirstCol AndAlso c <= s.LastCol
-    End Function
-
-    Private Sub DrawCell(ByVal g As Graphics, ByVal r As Integer, ByVal c As Integer, ByVal rc As Rectangle, ByVal printing As Boolean)
+    Private Sub DrawCell(ByVal g As Graphics, ByVal r As Integer, ByVal c As Integer, ByVal rc As Rectangle, ByVal printing As Boolean, ByVal s As Global.FlexCell.Range)
         Dim d As CellData = GetData(r, c, False)
         If printing AndAlso d IsNot Nothing AndAlso Not d.Printable Then Return
         Dim isFixed As Boolean = r < m_FixedRows OrElse c < m_FixedCols
         Dim back As Color
         If isFixed Then
-            Dim s As Global.FlexCell.Range = Selection
             back = If(Not printing AndAlso ((r >= s.FirstRow AndAlso r <= s.LastRow) OrElse (c >= s.FirstCol AndAlso c <= s.LastCol)), BackColorFixedSel, BackColorFixed)
             If d IsNot Nothing AndAlso Not d.Back.IsEmpty Then back = d.Back
         Else
             back = If(d Is Nothing OrElse d.Back.IsEmpty, RowBackColor(r), d.Back)
-            If Not printing AndAlso InSelection(r, c) AndAlso Not (r = m_Row AndAlso c = m_Col) Then back = Blend(back, SystemColors.Highlight)
+            If Not printing AndAlso r >= s.FirstRow AndAlso r <= s.LastRow AndAlso c >= s.FirstCol AndAlso c <= s.LastCol AndAlso Not (r = m_Row AndAlso c = m_Col) Then back = Blend(back, SystemColors.Highlight)
         End If
         Using b As New SolidBrush(back)
             g.FillRectangle(b, rc)

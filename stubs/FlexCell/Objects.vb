@@ -40,14 +40,12 @@ Public Class Cell
     End Property
     Public WriteOnly Property FontSize() As Single
         Set(ByVal value As Single)
-            Dim f As Font = Font
-            Me.Font = New Font(f.FontFamily, value, f.Style)
+            g.Range(Row, Col, Row, Col).FontSize = value
         End Set
     End Property
     Public WriteOnly Property FontBold() As Boolean
         Set(ByVal value As Boolean)
-            Dim f As Font = Font
-            Me.Font = New Font(f, If(value, f.Style Or FontStyle.Bold, f.Style And Not FontStyle.Bold))
+            g.Range(Row, Col, Row, Col).FontBold = value
         End Set
     End Property
     Public Property ForeColor() As Color
