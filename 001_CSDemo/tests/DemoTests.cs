@@ -219,10 +219,15 @@ namespace CSDemo.Tests
 				Ui.Type(grid, "2");
 				Assert.Equal("2", grid.Cell(2, 4).Text);
 				Assert.Equal("318", grid.Cell(2, 5).Text);
+				// Unit price keeps two decimals.
+				Ui.ClickCell(grid, 2, 3);
+				Ui.Type(grid, "1.234");
+				Assert.Equal("1.23", grid.Cell(2, 3).Text);
+				Assert.Equal("2.46", grid.Cell(2, 5).Text);
 				// A locked Total takes no typing.
 				Ui.ClickAt(grid, 540, 50);
 				Ui.Type(grid, "5");
-				Assert.Equal("318", grid.Cell(2, 5).Text);
+				Assert.Equal("2.46", grid.Cell(2, 5).Text);
 			});
 		}
 
@@ -260,6 +265,13 @@ namespace CSDemo.Tests
 				// ProductName of row 1 (column 2 starts at 30 + 80 = 110).
 				Ui.ClickAt(grid, 150, 30);
 				Ui.Type(grid, "Green Tea");
+				// Category offers its eight names in a list that takes no typing.
+				Ui.ClickCell(grid, 1, 3);
+				var category = (ComboBox)grid.Editor;
+				Assert.Equal(ComboBoxStyle.DropDownList, category.DropDownStyle);
+				Assert.Equal(8, category.Items.Count);
+				category.SelectedItem = "Seafood";
+				Ui.Raise(category, "OnSelectionChangeCommitted", System.EventArgs.Empty);
 				Ui.Click(form, "mnuSave");
 				Assert.Equal("OK", Ui.Messages[0]);
 				Assert.Equal("Green Tea", grid.Cell(1, 2).Text);
@@ -278,9 +290,9 @@ namespace CSDemo.Tests
 			using (var db = new SqliteConnection("Data Source=" + System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Products.mdb")))
 			{
 				db.Open();
-				var cmd = new SqliteCommand("SELECT ProductName FROM products WHERE ProductID = @id", db);
+				var cmd = new SqliteCommand("SELECT ProductName || '/' || Category FROM products WHERE ProductID = @id", db);
 				cmd.Parameters.AddWithValue("@id", 1);
-				Assert.Equal("Green Tea", cmd.ExecuteScalar());
+				Assert.Equal("Green Tea/Seafood", cmd.ExecuteScalar());
 			}
 		}
 
@@ -339,6 +351,27 @@ namespace CSDemo.Tests
 				Ui.Click(form, "mnuUnlock");
 				Ui.ClickCell(grid, 2, 3);
 				Assert.Equal("1", grid.Cell(2, 3).Text);
+			});
+		}
+
+		[Fact]
+		public void Demo2MaskMenuFiltersTypedKeys()
+		{
+			Ui.Run(() =>
+			{
+				Form form = Ui.Open("2");
+				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+				string[] masks = { "mnuMask_Letter", "mnuMask_Upper", "mnuMask_Lower", "mnuMask_Numeric", "mnuMask_None" };
+				string[] typed = { "a1b", "ab", "AB", "-1.5-", "a1" };
+				string[] kept = { "ab", "AB", "ab", "-15", "a1" };
+				for (int i = 0; i < masks.Length; i++)
+				{
+					Ui.ClickCell(grid, 1, i + 1);
+					Ui.Click(form, masks[i]);
+					Ui.ClickCell(grid, 1, i + 1);
+					Ui.Type(grid, typed[i]);
+					Assert.Equal(kept[i], grid.Cell(1, i + 1).Text);
+				}
 			});
 		}
 

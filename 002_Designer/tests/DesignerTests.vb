@@ -43,18 +43,23 @@ Public Class DesignerTests
         Ui.Run(Sub()
                    Dim form As Designer.frmMain = Open()
                    form.Grid1.Range(1, 2, 1, 2).SelectCells()
-                   Dim maxLength As String = "40000"
+                   ' The first OK has a max length out of range, the second a decimal length, the third passes.
+                   Dim maxLength() As String = {"40000", "12", "12"}, decimals() As String = {"2", "9", "2"}
+                   Dim tries As Integer
                    Ui.Answer = Function(f)
-                                   Ui.Get(Of TextBox)(f, "txtMaxLength").Text = maxLength
+                                   Ui.Get(Of TextBox)(f, "txtMaxLength").Text = maxLength(tries)
+                                   Ui.Get(Of TextBox)(f, "txtDecimalLength").Text = decimals(tries)
                                    Ui.Get(Of ComboBox)(f, "cboMask").SelectedIndex = 6
                                    Ui.Get(Of TextBox)(f, "txtColTitle").Text = "Price"
                                    Dim ok As Button = Ui.Get(Of Button)(f, "cmdOK")
                                    f.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
-                                   maxLength = "12"
+                                   tries += 1
                                    Return DialogResult.None
                                End Function
                    form.mnuColumnProperties.PerformClick()
                    Assert.Equal("Maximal character length, limited to number, ranging from 0 to 32767.", Ui.Messages(0))
+                   Assert.Equal("Decimal length, limited to number, ranging from 0 to 5.", Ui.Messages(1))
+                   Assert.Equal(2, form.Grid1.Column(2).DecimalLength)
                    Assert.Equal(12, form.Grid1.Column(2).MaxLength)
                    Assert.Equal(FlexCell.Grid.MaskEnum.Numeric, form.Grid1.Column(2).Mask)
                    Assert.Equal("Price", form.Grid1.Cell(0, 2).Text)
