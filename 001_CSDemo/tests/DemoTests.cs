@@ -483,9 +483,12 @@ namespace CSDemo.Tests
 		[Fact]
 		public void Demo2ExportToHTMLWritesATableWithTheMerge()
 		{
-			string html = System.IO.File.ReadAllText(Demo2Writes("mnuExportToHTML", ".html"));
-			Assert.Contains(">Tom<", html);
-			Assert.Contains("colspan=\"2\"", html);
+			// Read back the way a browser sees it: the document as headless Chromium parsed it.
+			var chromium = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("chromium", "--headless --no-sandbox --disable-gpu --dump-dom \"file://" + Demo2Writes("mnuExportToHTML", ".html") + "\"") { RedirectStandardOutput = true, RedirectStandardError = true, UseShellExecute = false });
+			string dom = chromium.StandardOutput.ReadToEnd();
+			Assert.Contains("<tbody><tr", dom);
+			Assert.Contains(">Tom</td>", dom);
+			Assert.Contains("<td colspan=\"2\"", dom);
 		}
 
 		[Fact]
