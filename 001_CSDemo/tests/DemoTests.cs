@@ -99,13 +99,24 @@ namespace CSDemo.Tests
 			string browser = System.IO.Path.GetFullPath("../../../../../stubs/bin/browser");
 			System.Environment.SetEnvironmentVariable("BROWSER", browser);
 			System.Environment.SetEnvironmentVariable("BROWSER_LOG", log);
-			Ui.Run(() =>
+			// No desktop handler for web links is to be found, so xdg-open hands the address to $BROWSER.
+			string[] xdg = { "XDG_DATA_HOME", "XDG_DATA_DIRS", "XDG_CONFIG_HOME", "XDG_CONFIG_DIRS" };
+			string[] saved = System.Array.ConvertAll(xdg, System.Environment.GetEnvironmentVariable);
+			foreach (string name in xdg) System.Environment.SetEnvironmentVariable(name, System.IO.Path.GetTempPath() + "none");
+			try
 			{
-				Form form = Ui.Open("1");
-				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
-				Ui.Click(form, "mnuAddData");
-				Ui.ClickAt(grid, 500, 50);
-			});
+				Ui.Run(() =>
+				{
+					Form form = Ui.Open("1");
+					var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
+					Ui.Click(form, "mnuAddData");
+					Ui.ClickAt(grid, 500, 50);
+				});
+			}
+			finally
+			{
+				for (int i = 0; i < xdg.Length; i++) System.Environment.SetEnvironmentVariable(xdg[i], saved[i]);
+			}
 			for (int i = 0; i < 50 && System.IO.File.ReadAllText(log) == ""; i++) System.Threading.Thread.Sleep(100);
 			Assert.Equal("http://www.sample.example/cn\n", System.IO.File.ReadAllText(log));
 		}
