@@ -32,14 +32,21 @@ Partial Public Class Grid
         SetSize(50, 10)
     End Sub
 
-    Public Function SaveFile(ByVal name As String) As Boolean
-        name = AskName(name, True, "Grid Files (*.flx)|*.flx")
-        If name = "" Then Return False
+    ''' <summary>A new document whose root element Grid holds the grid's size, the open edit committed first.</summary>
+    Private Function GridDocument() As XmlDocument
         CommitEdit()
         Dim doc As New XmlDocument()
         Dim root As XmlElement = doc.CreateElement("Grid")
         doc.AppendChild(root)
         root.SetAttribute("Rows", Rows.ToString()) : root.SetAttribute("Cols", Cols.ToString())
+        Return doc
+    End Function
+
+    Public Function SaveFile(ByVal name As String) As Boolean
+        name = AskName(name, True, "Grid Files (*.flx)|*.flx")
+        If name = "" Then Return False
+        Dim doc As XmlDocument = GridDocument()
+        Dim root As XmlElement = doc.DocumentElement
         root.SetAttribute("FixedRows", m_FixedRows.ToString()) : root.SetAttribute("FixedCols", m_FixedCols.ToString())
         For c As Integer = 0 To Cols - 1
             Dim cd As ColData = ColList(c)
@@ -218,11 +225,8 @@ Partial Public Class Grid
     Public Function ExportToXML(ByVal name As String) As Boolean
         name = AskName(name, True, "XML Files (*.xml)|*.xml")
         If name = "" Then Return False
-        CommitEdit()
-        Dim doc As New XmlDocument()
-        Dim root As XmlElement = doc.CreateElement("Grid")
-        doc.AppendChild(root)
-        root.SetAttribute("Rows", Rows.ToString()) : root.SetAttribute("Cols", Cols.ToString())
+        Dim doc As XmlDocument = GridDocument()
+        Dim root As XmlElement = doc.DocumentElement
         For r As Integer = 0 To Rows - 1
             For c As Integer = 0 To Cols - 1
                 Dim t As String = DisplayText(r, c)

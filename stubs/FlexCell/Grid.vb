@@ -398,40 +398,31 @@ Partial Public Class Grid
     End Function
 
     Private Function FixedWidth() As Integer
-        Dim w As Integer
-        For c As Integer = 0 To m_FixedCols - 1 : w += ColW(c) : Next
-        Return w
+        Return Span(0, m_FixedCols, AddressOf ColW)
     End Function
 
     Private Function FixedHeight() As Integer
-        Dim h As Integer
-        For r As Integer = 0 To m_FixedRows - 1 : h += RowH(r) : Next
-        Return h
+        Return Span(0, m_FixedRows, AddressOf RowH)
+    End Function
+
+    ''' <summary>From the start of item first to the start of item i, in the given sizes; negative
+    ''' when i comes before first.</summary>
+    Friend Shared Function Span(ByVal first As Integer, ByVal i As Integer, ByVal size As Func(Of Integer, Integer)) As Integer
+        Dim d As Integer
+        For k As Integer = first To i - 1 : d += size(k) : Next
+        For k As Integer = i To first - 1 : d -= size(k) : Next
+        Return d
     End Function
 
     ''' <summary>Left of a column on the screen; scrolled columns count from LeftCol.</summary>
     Friend Function ColX(ByVal c As Integer) As Integer
-        Dim x As Integer
-        If c < m_FixedCols Then
-            For i As Integer = 0 To c - 1 : x += ColW(i) : Next
-            Return x
-        End If
-        x = FixedWidth()
-        For i As Integer = m_LeftCol To c - 1 : x += ColW(i) : Next
-        For i As Integer = c To m_LeftCol - 1 : x -= ColW(i) : Next
-        Return x
+        If c < m_FixedCols Then Return Span(0, c, AddressOf ColW)
+        Return FixedWidth() + Span(m_LeftCol, c, AddressOf ColW)
     End Function
 
     Friend Function RowY(ByVal r As Integer) As Integer
-        Dim y As Integer
-        If r < m_FixedRows Then
-            For i As Integer = 0 To r - 1 : y += RowH(i) : Next
-            Return y
-        End If
-        y = FixedHeight()
-        For i As Integer = m_TopRow To r - 1 : y += RowH(i) : Next
-        For i As Integer = r To m_TopRow - 1 : y -= RowH(i) : Next
-        Return y
+        If r < m_FixedRows Then Return Span(0, r, AddressOf RowH)
+        Return FixedHeight() + Span(m_TopRow, r, AddressOf RowH)
     End Function
 
     ''' <summary>The last visible column stretches to the right edge when ExtendLastCol is set.</summary>

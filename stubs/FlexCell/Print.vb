@@ -89,21 +89,9 @@ Partial Public Class Grid
         If m_Pages Is Nothing Then m_Pages = Paginate(area)
         If m_Pages.Count = 0 Then Return
         Dim pg As Rectangle = m_Pages(m_Page)
-        Dim width As Integer
-        For c As Integer = pg.Left To pg.Right : width += ColW(c) : Next
-        Dim x0 As Integer = area.Left + If(m_PageSetup.CenterHorizontally, Math.Max(0, (area.Width - width) \ 2), 0)
-        Dim px As Func(Of Integer, Integer) = Function(c)
-                                                  Dim x As Integer = x0
-                                                  For i As Integer = pg.Left To c - 1 : x += ColW(i) : Next
-                                                  For i As Integer = c To pg.Left - 1 : x -= ColW(i) : Next
-                                                  Return x
-                                              End Function
-        Dim py As Func(Of Integer, Integer) = Function(r)
-                                                  Dim y As Integer = area.Top
-                                                  For i As Integer = pg.Top To r - 1 : y += RowH(i) : Next
-                                                  For i As Integer = r To pg.Top - 1 : y -= RowH(i) : Next
-                                                  Return y
-                                              End Function
+        Dim x0 As Integer = area.Left + If(m_PageSetup.CenterHorizontally, Math.Max(0, (area.Width - Span(pg.Left, pg.Right + 1, AddressOf ColW)) \ 2), 0)
+        Dim px As Func(Of Integer, Integer) = Function(c) x0 + Span(pg.Left, c, AddressOf ColW)
+        Dim py As Func(Of Integer, Integer) = Function(r) area.Top + Span(pg.Top, r, AddressOf RowH)
         Dim rows As New List(Of Integer), cols As New List(Of Integer)
         For r As Integer = pg.Top To pg.Bottom
             If RowList(r).Visible Then rows.Add(r)
