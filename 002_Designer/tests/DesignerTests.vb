@@ -169,14 +169,17 @@ Public Class DesignerTests
                    Ui.Type(form.Grid1, "Designed")
                    Dim shown As New List(Of Object)
                    Ui.Answer = Function(f)
-                                   shown.Add(f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f))
-                                   If TypeOf f Is PrintPreviewDialog Then shown.Add(CType(f, PrintPreviewDialog).Document)
+                                   If TypeOf f Is PrintPreviewDialog Then
+                                       shown.Add(CType(f, PrintPreviewDialog).Document)
+                                   Else
+                                       shown.Add(f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                   End If
                                    Return DialogResult.Cancel
                                End Function
                    form.mnuPageSetup.PerformClick()
                    ClickItem(form, 5)
                    Assert.IsType(Of PageSetupDialog)(shown(0))
-                   Assert.IsType(Of Printing.PrintDocument)(shown(2))
+                   Assert.IsType(Of Printing.PrintDocument)(shown(1))
                    ClickItem(form, 4)
                    Assert.Empty(Ui.Messages)
                    form.Hide()
