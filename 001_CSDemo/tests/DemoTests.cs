@@ -273,6 +273,12 @@ namespace CSDemo.Tests
 				var grid = Ui.Get<FlexCell.Grid>(form, "grid1");
 				Assert.Equal("Chai", grid.Cell(1, 2).Text);
 				Assert.Equal("ProductName", grid.Cell(0, 2).Text);
+				// Discontinued (the last column, from 30 + 80 + 200 + 120 + 80 = 510 to the grid's edge): Chocolade's box is ticked, Aniseed Syrup's is empty.
+				var boxes = Ui.Snapshot(grid);
+				int middle = (510 + grid.ClientSize.Width) / 2 - 2, row2 = grid.Row(0).Height + grid.Row(1).Height, row3 = row2 + grid.Row(2).Height;
+				System.Func<System.Drawing.Color, bool> ink = p => p.GetBrightness() < 0.3f;
+				Assert.True(Any(boxes, new System.Drawing.Rectangle(middle, row3 + grid.Row(3).Height / 2 - 2, 5, 5), ink));
+				Assert.False(Any(boxes, new System.Drawing.Rectangle(middle, row2 + grid.Row(2).Height / 2 - 2, 5, 5), ink));
 				// ProductName of row 1 (column 2 starts at 30 + 80 = 110).
 				Ui.ClickAt(grid, 150, 30);
 				Ui.Type(grid, "Green Tea");
