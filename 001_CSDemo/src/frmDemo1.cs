@@ -193,7 +193,7 @@ namespace CSDemo
 				// "Wheel" matches an item text in the column 2 drop-down list.
 				grid1.Cell(i, 2).Text = "Wheel" ;
 				grid1.Cell(i, 3).Text = "1";
-				grid1.Cell(i, 4).Text = "12-25-2004";
+				grid1.Cell(i, 4).Text = "2004-12-25";
 				grid1.Cell(i, 5).Text = "C:\\Readme.txt";
 				grid1.Cell(i, 6).Text = "http://www.sample.example/cn";
 			}

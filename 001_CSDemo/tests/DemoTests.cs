@@ -43,6 +43,8 @@ namespace CSDemo.Tests
 				Ui.Click(form, "mnuAddData");
 				Assert.Equal(5001, grid.Rows);
 				Assert.Equal("Row 7", grid.Cell(7, 1).Text);
+				// The Calendar column takes its dates in the grid's year-first DateFormat.
+				Assert.Equal("2004-12-25", grid.Cell(5000, 4).Text);
 				Assert.Equal(new[] { "OK.", "OK." }, Ui.Messages.ToArray());
 			});
 		}
