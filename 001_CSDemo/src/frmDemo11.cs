@@ -188,6 +188,7 @@ namespace CSDemo
 					y = Convert.ToInt32(e.Bounds.Top + (e.Bounds.Height - stringRectangle.Height) / 2);
 
 					e.Graphics.DrawString(sDraw, aFont, myBrush, x, y);
+					myBrush.Dispose();
 					e.Handled = true;
 					break;
 

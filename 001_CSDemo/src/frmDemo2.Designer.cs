@@ -1184,10 +1184,12 @@ namespace CSDemo
 
 			aInputBox.lblPrompt.Text = "Please input the number of rows: ";
 
-			if (aInputBox.ShowDialog() == DialogResult.OK)
-			{
-				strInput = aInputBox.txtInput.Text;
+			DialogResult result = aInputBox.ShowDialog();
+			strInput = aInputBox.txtInput.Text;
+			aInputBox.Dispose();
 
+			if (result == DialogResult.OK)
+			{
 				if (strInput.Trim().Length == 0)
 					return;
 
@@ -1216,10 +1218,12 @@ namespace CSDemo
 
 			aInputBox.lblPrompt.Text = "Please input the number of columns:";
 
-			if (aInputBox.ShowDialog() == DialogResult.OK)
-			{
-				strInput = aInputBox.txtInput.Text;
+			DialogResult result = aInputBox.ShowDialog();
+			strInput = aInputBox.txtInput.Text;
+			aInputBox.Dispose();
 
+			if (result == DialogResult.OK)
+			{
 				if (strInput.Trim().Length == 0)
 					return;
 
