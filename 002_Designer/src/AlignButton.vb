@@ -103,7 +103,7 @@ Public Class PopupAlign
         BitBlt(DC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
 
 
-        DeleteDC(hdcMem)
+        DeleteCompatibleBuffer(hdcMem)
         e.Graphics.ReleaseHdc(DC)
 
     End Sub
@@ -242,7 +242,7 @@ Public Class PopupAlign
         DrawEdge(hdcMem, rr, 5, 15)
         BitBlt(DC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
 
-        DeleteDC(hdcMem)
+        DeleteCompatibleBuffer(hdcMem)
         e.Graphics.ReleaseHdc(DC)
     End Sub
 

@@ -91,6 +91,7 @@ Friend Module ApiDeclarations
     Public Const DI_NORMAL As Integer = 3
     Public Const DST_ICON As Integer = 3
     Public Const DSS_MONO As Integer = &H80
+    Public Const OBJ_BITMAP As Integer = 7
 
 
     Public Declare Function GetVersion Lib "kernel32" () As Integer
@@ -104,6 +105,8 @@ Friend Module ApiDeclarations
     Public Declare Function DeleteDC Lib "gdi32" (ByVal hdc As IntPtr) As Boolean
 
     Public Declare Function DeleteObject Lib "gdi32" (ByVal hObject As IntPtr) As Boolean
+
+    Public Declare Function GetCurrentObject Lib "gdi32" (ByVal hdc As IntPtr, ByVal uObjectType As Integer) As IntPtr
 
     Public Declare Function BitBlt Lib "gdi32" (ByVal hDestDC As IntPtr, ByVal X As Integer, ByVal Y As Integer, _
         ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hSrcDC As IntPtr, _

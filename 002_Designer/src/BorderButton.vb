@@ -151,7 +151,7 @@ Public Class PopupBorder
         BitBlt(lDC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, SRCCOPY)
 
         ' Delete the compatible device context
-        DeleteDC(hdcMem)
+        DeleteCompatibleBuffer(hdcMem)
 
         ' Release the device context after painting
         e.Graphics.ReleaseHdc(lDC)
@@ -345,7 +345,7 @@ Public Class PopupBorder
 
         End With
 
-        DeleteDC(MemDC)
+        DeleteCompatibleBuffer(MemDC)
 
         ' Release the device context after painting
         e.Graphics.ReleaseHdc(lDC)

@@ -78,7 +78,7 @@ Public Class PopupColor
         DrawBitmapEx(hdcImg, 26, 10, 5, 3, arrowBmp, 0, 0, 5, 3, 8913094)
         DrawGradient(hdcImg, 3, 15, 16, 3, iColor, iColor, False, 1)
         API.BitBlt(hdcButton, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcImg, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
-        API.DeleteDC(hdcImg)
+        DeleteCompatibleBuffer(hdcImg)
         e.Graphics.ReleaseHdc(hdcButton)
 
     End Sub
@@ -281,7 +281,7 @@ Public Class PopupColor
         API.SetRect(rct, 0, 0, PictureBox1.Width, PictureBox1.Height)
         API.DrawEdge(hdcImg, rct, &H5, &HF)
         API.BitBlt(hdcButton, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcImg, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
-        API.DeleteDC(hdcImg)
+        DeleteCompatibleBuffer(hdcImg)
         e.Graphics.ReleaseHdc(hdcButton)
 
     End Sub

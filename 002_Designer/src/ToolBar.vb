@@ -116,7 +116,7 @@ Public Class ToolBar
 
         Call BitBlt(hDCBuffer, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hDCMem, e.ClipRectangle.Left, e.ClipRectangle.Top, SRCCOPY)
 
-        Call DeleteDC(hDCMem)
+        Call DeleteCompatibleBuffer(hDCMem)
 
         e.Graphics.ReleaseHdc(hDCBuffer)
     End Sub

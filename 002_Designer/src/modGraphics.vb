@@ -27,10 +27,8 @@ Friend Module modGraphics
         ' GDI does not delete objects still selected into a DC.
         Call SelectObject(hDC, hOldBrsh)
         Call DeleteObject(hBrsh)
-        Call DeleteObject(hOldBrsh)
         Call SelectObject(hDC, hOldPen)
         Call DeleteObject(hPen)
-        Call DeleteObject(hOldPen)
     End Sub
 
     Public Sub DrawLines(ByVal hDC As IntPtr, ByVal Left As Integer, ByVal Top As Integer, ByVal Right As Integer, ByVal Bottom As Integer, Optional ByVal ColorEnd As Integer = 0, Optional ByVal Thickness As Integer = 1, Optional ByVal Style As Integer = PS_SOLID)
@@ -42,7 +40,6 @@ Friend Module modGraphics
         Call LineTo(hDC, Right, Bottom)
         Call SelectObject(hDC, hOldPen)
         Call DeleteObject(hPen)
-        Call DeleteObject(hOldPen)
     End Sub
 
     Public Sub DrawBitmap(ByVal hDest As IntPtr, ByVal x As Long, ByVal y As Long, ByVal Width As Long, ByVal Height As Long, ByVal Bitmap As Bitmap, ByVal Rop As Long)
@@ -52,9 +49,9 @@ Friend Module modGraphics
         hDC = CreateCompatibleDC(hDest)
         img = Bitmap.GetHbitmap()
         hOldImg = SelectObject(hDC, img)
-        Call DeleteObject(img)
-        Call DeleteObject(hOldImg)
         BitBlt(hDest, x, y, Width, Height, hDC, 0, 0, Rop)
+        Call SelectObject(hDC, hOldImg)
+        Call DeleteObject(img)
         Call DeleteDC(hDC)
     End Sub
 
@@ -66,12 +63,12 @@ Friend Module modGraphics
         hDC = CreateCompatibleDC(hDest)
         img = Bitmap.GetHbitmap()
         hOldImg = SelectObject(hDC, img)
-        Call DeleteObject(img)
-        Call DeleteObject(hOldImg)
         ' HALFTONE smooths scaling. The old mode is restored so hDest is left as it was found.
         OldStretchMode = SetStretchBltMode(hDest, HALFTONE)
         StretchBlt(hDest, x, y, Width, Height, hDC, SrcX, SrcY, SrcWidth, SrcHeight, Rop)
         Call SetStretchBltMode(hDest, OldStretchMode)
+        Call SelectObject(hDC, hOldImg)
+        Call DeleteObject(img)
         Call DeleteDC(hDC)
     End Sub
 
@@ -95,19 +92,27 @@ Friend Module modGraphics
 
     ''' <summary>
     ''' Returns a memory DC holding a Width x Height bitmap. The bitmap is made compatible with hDC
-    ''' because a fresh memory DC is monochrome. The caller must DeleteDC the result.
+    ''' because a fresh memory DC is monochrome. The caller frees both with DeleteCompatibleBuffer.
     ''' </summary>
     Public Function CreateCompatibleBuffer(ByVal hDC As IntPtr, ByVal Width As Integer, ByVal Height As Integer) As IntPtr
         Dim TheBuffer As IntPtr
         Dim BufferImage As IntPtr
-        Dim hOldImg As IntPtr
         TheBuffer = CreateCompatibleDC(hDC)
         BufferImage = CreateCompatibleBitmap(hDC, Width, Height)
-        hOldImg = SelectObject(TheBuffer, BufferImage)
-        Call DeleteObject(BufferImage)
-        Call DeleteObject(hOldImg)
+        Call SelectObject(TheBuffer, BufferImage)
         CreateCompatibleBuffer = TheBuffer
     End Function
+
+    ''' <summary>
+    ''' Deletes a DC made by CreateCompatibleBuffer, then its bitmap, which GDI frees only once no
+    ''' DC holds it.
+    ''' </summary>
+    Public Sub DeleteCompatibleBuffer(ByVal hDC As IntPtr)
+        Dim BufferImage As IntPtr
+        BufferImage = GetCurrentObject(hDC, OBJ_BITMAP)
+        Call DeleteDC(hDC)
+        Call DeleteObject(BufferImage)
+    End Sub
 
     ''' <summary>
     ''' True on the NT platform at version 5.1 or later. Major*10+Minor maps 5.1 to 51 and 6.0 to

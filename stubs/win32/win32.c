@@ -10,4 +10,4 @@ STUB(CreateFontA) STUB(ReleaseCapture) STUB(DrawStateA) STUB(DrawEdge) STUB(Draw
 STUB(DrawIconEx) STUB(FillRect) STUB(GetCapture) STUB(GetClientRect) STUB(GetCursorPos)
 STUB(GetDeviceCaps) STUB(GetWindowRect) STUB(GetStockObject) STUB(ScreenToClient)
 STUB(SendMessageA) STUB(SetCapture) STUB(SetParent) STUB(SetRect) STUB(SetStretchBltMode)
-STUB(SetWindowLongA)
+STUB(SetWindowLongA) STUB(GetCurrentObject)
