@@ -266,9 +266,11 @@ Public Class PopupAlign
             y = rc.Right + 1 - x
         End If
 
-        ' With no room below, the bounds are left unchanged.
+        ' With no room below, the picker opens above the button.
         If rc.Bottom < Screen.PrimaryScreen.Bounds.Height - h Then
             PictureBox1.SetBounds(y, rc.Bottom, x, h)
+        Else
+            PictureBox1.SetBounds(y, rc.Top - h, x, h)
         End If
 
         PictureBox1.Visible = True

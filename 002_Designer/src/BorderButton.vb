@@ -352,7 +352,7 @@ Public Class PopupBorder
     End Sub
 
     Private Sub ShowPalette()
-        ' Positions the palette beneath the button and captures the mouse.
+        ' Positions the palette below the button, or above it, and captures the mouse.
         Dim height As Integer
         Dim left As Integer
         Dim width As Integer
@@ -386,9 +386,11 @@ Public Class PopupBorder
             left = rc.Right + 1 - width
         End If
 
-        ' Only position the palette when it fits above the bottom of the screen
+        ' Below the button when the palette fits above the bottom of the screen, else above it
         If rc.Bottom < System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height - height Then
             PictureBox1.SetBounds(left, rc.Bottom, width, height)
+        Else
+            PictureBox1.SetBounds(left, rc.Top - height, width, height)
         End If
 
         PictureBox1.Visible = True

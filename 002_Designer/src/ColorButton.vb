@@ -313,6 +313,8 @@ Public Class PopupColor
         End If
         If rctDsk.Top < (Screen.PrimaryScreen.Bounds.Height - intY) Then
             PictureBox1.SetBounds(intLeft, rctDsk.Top, intX, intY)
+        Else
+            PictureBox1.SetBounds(intLeft, rctDsk.Bottom - intY, intX, intY)
         End If
         PictureBox1.Visible = True
         API.SetCapture(PictureBox1.Handle.ToInt32)
