@@ -219,9 +219,9 @@ Public Class frmColumn
 
         If cboCellType.SelectedIndex = 1 Then
             Dim arrLists As Object
-            ' Splitting "A" & vbCrLf & "B" & vbCrLf gives three entries, the last one empty, and
-            ' each entry is added.
-            arrLists = Split((txtList.Text), vbCrLf)
+            ' The line breaks that end the text are dropped first, so "A" & vbCrLf & "B" & vbCrLf
+            ' gives the two entries A and B, and each entry is added.
+            arrLists = Split(txtList.Text.TrimEnd(ControlChars.Cr, ControlChars.Lf), vbCrLf)
 
             If UBound(arrLists) >= 0 Then
                 ' The existing items are cleared, so the text replaces the list rather than adding

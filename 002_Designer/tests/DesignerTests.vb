@@ -63,6 +63,18 @@ Public Class DesignerTests
                    Assert.Equal(12, form.Grid1.Column(2).MaxLength)
                    Assert.Equal(FlexCell.Grid.MaskEnum.Numeric, form.Grid1.Column(2).Mask)
                    Assert.Equal("Price", form.Grid1.Cell(0, 2).Text)
+                   ' As a combo column, the list typed once comes back unchanged through a second OK.
+                   Ui.Answer = Function(f)
+                                   Ui.Get(Of ComboBox)(f, "cboCellType").SelectedIndex = 1
+                                   If tries = 3 Then Ui.Get(Of TextBox)(f, "txtList").Text = "A" & vbCrLf & "B"
+                                   Dim ok As Button = Ui.Get(Of Button)(f, "cmdOK")
+                                   f.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
+                                   tries += 1
+                                   Return DialogResult.None
+                               End Function
+                   form.mnuColumnProperties.PerformClick()
+                   form.mnuColumnProperties.PerformClick()
+                   Assert.Equal(New Object() {"A", "B"}, New ArrayList(form.Grid1.ComboBox(2).Items).ToArray())
                    form.Hide()
                End Sub)
     End Sub
