@@ -219,7 +219,7 @@ Public Class PopupAlign
 
         DrawGradient(hdcMem, 0, 0, PictureBox1.Width, PictureBox1.Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
         For imgy = 0 To 2
-            For imgx = 0 To 3
+            For imgx = 0 To 2
                 DrawBitmapEx(hdcMem, 8 + imgx * 28, 8 + imgy * 27, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, &HCC0020)
             Next
         Next

@@ -253,7 +253,6 @@ Public Class PopupColor
         ' deleted font.
         API.SelectObject(hdcImg, hOldFont)
         API.DeleteObject(hFont)
-        API.DeleteObject(hOldFont)
         For xrow = 0 To 4
             For xcol = 0 To 7
                 DrawGradient(hdcImg, 8 + (xcol * 18), 32 + (xrow * 18), 12, 12, 8421504, bColors(xrow, xcol), False, 1)

@@ -288,7 +288,7 @@ Partial Class frmColumn
         Me.chkTabStop.Location = New System.Drawing.Point(280, 152)
         Me.chkTabStop.Name = "chkTabStop"
         Me.chkTabStop.Size = New System.Drawing.Size(16, 24)
-        Me.chkTabStop.TabIndex = 17
+        Me.chkTabStop.TabIndex = 25
         '
         'Label12
         '
@@ -296,7 +296,7 @@ Partial Class frmColumn
         Me.Label12.Location = New System.Drawing.Point(192, 156)
         Me.Label12.Name = "Label12"
         Me.Label12.Size = New System.Drawing.Size(50, 17)
-        Me.Label12.TabIndex = 16
+        Me.Label12.TabIndex = 24
         Me.Label12.Text = "Tab&Stop:"
         '
         'frmColumn
