@@ -248,10 +248,14 @@ Module modFunctions
                 End If
             End If
 
-            ' Quit is skipped when an exception occurs, and the empty Catch hides every failure,
-            ' including a missing IDE.
-            oIDE.Application.Quit()
+            ' The empty Catch hides every failure, including a missing IDE; a started IDE is
+            ' quit in Finally all the same.
         Catch oEx
+        Finally
+            Try
+                If Not oIDE Is Nothing Then oIDE.Application.Quit()
+            Catch
+            End Try
         End Try
 
     End Sub
@@ -313,8 +317,12 @@ Module modFunctions
             oToolTab.Activate()
             oIDE.ExecuteCommand("View.PropertiesWindow", "")
             oToolTab.ToolBoxItems.Add("Grid", SelraVexLib, vsToolBoxItemFormat.vsToolBoxItemFormatDotNETComponent)
-            oIDE.Application.Quit()
         Catch oEx
+        Finally
+            Try
+                If Not oIDE Is Nothing Then oIDE.Application.Quit()
+            Catch
+            End Try
         End Try
 
     End Sub
