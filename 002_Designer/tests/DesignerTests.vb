@@ -44,13 +44,16 @@ Public Class DesignerTests
                    Dim form As Designer.frmMain = Open()
                    form.Grid1.Range(1, 2, 1, 2).SelectCells()
                    ' The first OK has a max length out of range, the second a decimal length, the third passes.
-                   Dim maxLength() As String = {"40000", "12", "12"}, decimals() As String = {"2", "9", "2"}
+                   ' The fourth and fifth make it a combo column: the list typed at the fourth stays as it is.
+                   Dim maxLength() As String = {"40000", "12", "12", "12", "12"}, decimals() As String = {"2", "9", "2", "2", "2"}
                    Dim tries As Integer
                    Ui.Answer = Function(f)
                                    Ui.Get(Of TextBox)(f, "txtMaxLength").Text = maxLength(tries)
                                    Ui.Get(Of TextBox)(f, "txtDecimalLength").Text = decimals(tries)
                                    Ui.Get(Of ComboBox)(f, "cboMask").SelectedIndex = 6
                                    Ui.Get(Of TextBox)(f, "txtColTitle").Text = "Price"
+                                   If tries >= 3 Then Ui.Get(Of ComboBox)(f, "cboCellType").SelectedIndex = 1
+                                   If tries = 3 Then Ui.Get(Of TextBox)(f, "txtList").Text = "A" & vbCrLf & "B"
                                    Dim ok As Button = Ui.Get(Of Button)(f, "cmdOK")
                                    f.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
                                    tries += 1
@@ -63,15 +66,6 @@ Public Class DesignerTests
                    Assert.Equal(12, form.Grid1.Column(2).MaxLength)
                    Assert.Equal(FlexCell.Grid.MaskEnum.Numeric, form.Grid1.Column(2).Mask)
                    Assert.Equal("Price", form.Grid1.Cell(0, 2).Text)
-                   ' As a combo column, the list typed once comes back unchanged through a second OK.
-                   Ui.Answer = Function(f)
-                                   Ui.Get(Of ComboBox)(f, "cboCellType").SelectedIndex = 1
-                                   If tries = 3 Then Ui.Get(Of TextBox)(f, "txtList").Text = "A" & vbCrLf & "B"
-                                   Dim ok As Button = Ui.Get(Of Button)(f, "cmdOK")
-                                   f.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
-                                   tries += 1
-                                   Return DialogResult.None
-                               End Function
                    form.mnuColumnProperties.PerformClick()
                    form.mnuColumnProperties.PerformClick()
                    Assert.Equal(New Object() {"A", "B"}, New ArrayList(form.Grid1.ComboBox(2).Items).ToArray())
