@@ -296,7 +296,7 @@ namespace CSDemo
 			// 
 			this.mnuOpenFile.Index = 1;
 			this.mnuOpenFile.Text = "Open ...";
-			this.mnuOpenFile.Click += new System.EventHandler(this.menuItem2_Click);
+			this.mnuOpenFile.Click += new System.EventHandler(this.mnuOpenFile_Click);
 			// 
 			// mnuSaveFile
 			// 
@@ -1009,7 +1009,7 @@ namespace CSDemo
 			grid1.Size = this.ClientSize;
 		}
 
-		private void menuItem2_Click(object sender, System.EventArgs e)
+		private void mnuOpenFile_Click(object sender, System.EventArgs e)
 		{
 			grid1.OpenFile("");
 		}
