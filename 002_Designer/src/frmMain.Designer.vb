@@ -91,7 +91,7 @@ Partial Public Class frmMain
     Friend WithEvents mnuProperties As System.Windows.Forms.MenuItem
     Friend WithEvents mnuColumnProperties As System.Windows.Forms.MenuItem
     Friend WithEvents mnuHelp As System.Windows.Forms.MenuItem
-    Friend WithEvents mhuHTMLHelp As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuHTMLHelp As System.Windows.Forms.MenuItem
     Friend WithEvents mnuAbout As System.Windows.Forms.MenuItem
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents btnForeColor As PopupColor
@@ -192,7 +192,7 @@ Partial Public Class frmMain
         Me.mnuProperties = New System.Windows.Forms.MenuItem
         Me.mnuColumnProperties = New System.Windows.Forms.MenuItem
         Me.mnuHelp = New System.Windows.Forms.MenuItem
-        Me.mhuHTMLHelp = New System.Windows.Forms.MenuItem
+        Me.mnuHTMLHelp = New System.Windows.Forms.MenuItem
         Me.mnuAbout = New System.Windows.Forms.MenuItem
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
         Me.btnForeColor = New PopupColor
@@ -614,13 +614,13 @@ Partial Public Class frmMain
         'mnuHelp
         '
         Me.mnuHelp.Index = 4
-        Me.mnuHelp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mhuHTMLHelp, Me.mnuAbout})
+        Me.mnuHelp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuHTMLHelp, Me.mnuAbout})
         Me.mnuHelp.Text = " &Help "
         '
-        'mhuHTMLHelp
+        'mnuHTMLHelp
         '
-        Me.mhuHTMLHelp.Index = 0
-        Me.mhuHTMLHelp.Text = "&Content"
+        Me.mnuHTMLHelp.Index = 0
+        Me.mnuHTMLHelp.Text = "&Content"
         '
         'mnuAbout
         '

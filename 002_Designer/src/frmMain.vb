@@ -361,7 +361,7 @@ Partial Public Class frmMain
         dlg = Nothing
     End Sub
 
-    Private Sub mnuCelType_TextBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCellType_TextBox.Click
+    Private Sub mnuCellType_TextBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCellType_TextBox.Click
         Grid1.Selection.CellType = FlexCell.Grid.CellTypeEnum.TextBox
     End Sub
 
@@ -543,7 +543,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub mhuHTMLHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mhuHTMLHelp.Click
+    Private Sub mhuHTMLHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHTMLHelp.Click
         Dim HelpFile As String
 
         ' StartupPath can already end in a backslash, for example at a drive root. Adding another
@@ -574,7 +574,7 @@ Partial Public Class frmMain
         ' action.
         tooltip1.SetToolTip(ToolBar1, "")
 
-        ' e.Button is the zero-based insertion index from the constructor, and separators count as
+        ' e.Index is the zero-based insertion index from the constructor, and separators count as
         ' items. Cases 3, 6, 10, 13 and 18 are the separators and do nothing. Adding or removing a
         ' toolbar item shifts every later index, so this table must change with it.
         Select Case e.Index

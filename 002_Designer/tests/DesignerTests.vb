@@ -77,7 +77,7 @@ Public Class DesignerTests
     Public Sub HelpContentSaysWhenTheHelpFileIsMissing()
         Ui.Run(Sub()
                    Dim form As Designer.frmMain = Open()
-                   form.mhuHTMLHelp.PerformClick()
+                   form.mnuHTMLHelp.PerformClick()
                    Assert.Equal("Help file doesn't exist.", Ui.Messages(0))
                    form.Hide()
                End Sub)
