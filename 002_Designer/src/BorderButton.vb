@@ -21,9 +21,9 @@ Public Class PopupBorder
         ''' Style index, computed as column + row * 4 over the palette grid; for example column 2,
         ''' row 1 gives 6.
         ''' </summary>
-        Public m_value As Integer
+        Public Style As Integer
         Public Sub New(ByVal Value As Integer)
-            m_value = Value
+            Style = Value
         End Sub
     End Class
 
@@ -37,9 +37,9 @@ Public Class PopupBorder
     ''' <summary>
     ''' ToWin32 packs a color as &amp;H00BBGGRR, so (8, 36, 107) becomes &amp;H6B2408.
     ''' </summary>
-    Private ColorButton As Integer
-    Private ColorButtonPressed As Integer
-    Private ColorButtonStressed As Integer
+    Private ColorFrame As Integer
+    Private ColorHot As Integer
+    Private ColorDown As Integer
     ''' <summary>
     ''' 0 = idle, 1 = mouse over, 2 = image part pressed, 3 = arrow part pressed; OnPaint picks the
     ''' gradients from this value.
@@ -63,9 +63,9 @@ Public Class PopupBorder
 
         ' Add any initialization after the InitializeComponent() call.
         ' Colors are kept as Win32 color values
-        ColorButton = ColorTranslator.ToWin32(Color.FromArgb(8, 36, 107))
-        ColorButtonPressed = ColorTranslator.ToWin32(Color.FromArgb(181, 190, 214))
-        ColorButtonStressed = ColorTranslator.ToWin32(Color.FromArgb(132, 146, 181))
+        ColorFrame = ColorTranslator.ToWin32(Color.FromArgb(8, 36, 107))
+        ColorHot = ColorTranslator.ToWin32(Color.FromArgb(181, 190, 214))
+        ColorDown = ColorTranslator.ToWin32(Color.FromArgb(132, 146, 181))
         ' Resource names must match the embedded file names exactly, namespace prefix included, or
         ' there is no stream to build the bitmap from.
         picb = New System.Drawing.Bitmap(Me.GetType().Assembly.GetManifestResourceStream("Designer.border.bmp"))
@@ -87,29 +87,29 @@ Public Class PopupBorder
         ' so the button is never seen half drawn.
         Dim lDC As IntPtr
         Dim hdcMem As IntPtr
-        Dim x As Integer
-        Dim id As Integer
+        Dim column As Integer
+        Dim row As Integer
 
 
-        ' Outside 0 to 11 neither Select matches, so id and x stay 0 and the first cell is drawn.
-        ' Example: 6 gives id 1 and x 2, so the source cell starts at (26, 13).
+        ' Outside 0 to 11 neither Select matches, so row and column stay 0 and the first cell is
+        ' drawn. Example: 6 gives row 1 and column 2, so the source cell starts at (26, 13).
         Select Case m_val
             Case 0 To 3
-                id = 0
+                row = 0
             Case 4 To 7
-                id = 1
+                row = 1
             Case 8 To 11
-                id = 2
+                row = 2
         End Select
         Select Case m_val
             Case 0, 4, 8
-                x = 0
+                column = 0
             Case 1, 5, 9
-                x = 1
+                column = 1
             Case 2, 6, 10
-                x = 2
+                column = 2
             Case 3, 7, 11
-                x = 3
+                column = 3
         End Select
         ' Device context calling for painting
         lDC = e.Graphics.GetHdc
@@ -127,22 +127,22 @@ Public Class PopupBorder
                 ' Nothing to draw
             Case 1
                 ' Mouse over the button
-                DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonPressed, False, 1)
-                DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonPressed, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, ColorFrame, ColorHot, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, ColorFrame, ColorHot, False, 1)
             Case 2
                 ' Image part pressed
-                DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonStressed, False, 1)
-                DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonPressed, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, ColorFrame, ColorDown, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, ColorFrame, ColorHot, False, 1)
             Case 3
                 ' Arrow part pressed
-                DrawGradient(hdcMem, 0, 0, 23, 22, ColorButton, ColorButtonPressed, False, 1)
-                DrawGradient(hdcMem, 22, 0, 13, 22, ColorButton, ColorButtonStressed, False, 1)
+                DrawGradient(hdcMem, 0, 0, 23, 22, ColorFrame, ColorHot, False, 1)
+                DrawGradient(hdcMem, 22, 0, 13, 22, ColorFrame, ColorDown, False, 1)
         End Select
 
 
         ' SRCAND ANDs the cell into the gradient, so white bitmap pixels let the background show
         ' through.
-        DrawBitmapEx(hdcMem, 4, 4, 13, 13, picb, x * 13, id * 13, 13, 13, SRCAND)
+        DrawBitmapEx(hdcMem, 4, 4, 13, 13, picb, column * 13, row * 13, 13, 13, SRCAND)
 
         ''arrow of the button
         DrawBitmapEx(hdcMem, 26, 10, 5, 3, arrowbmp, 0, 0, 5, 3, SRCAND)
@@ -237,7 +237,6 @@ Public Class PopupBorder
                 End If
             End If
         End If
-        Dim rtc As RECT
     End Sub
 
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
@@ -262,7 +261,6 @@ Public Class PopupBorder
 
             PictureBox1.Invalidate()
         End If
-        Dim rtc As RECT
     End Sub
 
     Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
@@ -356,14 +354,13 @@ Public Class PopupBorder
         Dim height As Integer
         Dim left As Integer
         Dim width As Integer
-        ' The extended style set below, &H88, is WS_EX_TOOLWINDOW (128) plus WS_EX_TOPMOST (8).
         Dim rc As RECT
 
         m_column = -1   ' -1 = Not Set
         m_row = -1
 
         ' Add toolwindow style to remove it from the Taskbar
-        SetWindowLong(PictureBox1.Handle.ToInt32, -20, &H88)
+        SetWindowLong(PictureBox1.Handle.ToInt32, GWL_EXSTYLE, WS_EX_TOOLWINDOW Or WS_EX_TOPMOST)
         ' Make Parentless
         SetParent(PictureBox1.Handle.ToInt32, 0)
 

@@ -641,7 +641,7 @@ Partial Public Class frmMain
 #Region " Other Controls events "
 
     Private Sub btnBorder_BorderStyleChanged(ByVal sender As System.Object, ByVal e As PopupBorder.ClickEventArgs) Handles btnBorder.Clicked
-        Select Case e.m_value
+        Select Case e.Style
             Case 0
                 ' Style 0 clears all eight edges, including both diagonals. The other styles add
                 ' edges without clearing existing ones.
