@@ -98,9 +98,9 @@ Public Class PopupAlign
                 DrawGradient(hdcMem, 22, 0, 13, 22, BorderColor, HiColor, False, 1)
         End Select
 
-        DrawBitmapEx(hdcMem, 3, 3, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, &HCC0020)
-        DrawBitmapEx(hdcMem, 26, 10, 5, 3, ArrowImage, 0, 0, 5, 3, &H8800C6)
-        BitBlt(DC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
+        DrawBitmapEx(hdcMem, 3, 3, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, SRCCOPY)
+        DrawBitmapEx(hdcMem, 26, 10, 5, 3, ArrowImage, 0, 0, 5, 3, SRCAND)
+        BitBlt(DC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, SRCCOPY)
 
 
         DeleteCompatibleBuffer(hdcMem)
@@ -140,16 +140,16 @@ Public Class PopupAlign
     End Sub
 
     Private Sub AlignButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
-        Dim temp As Integer
+        Dim PressedPart As Integer
         ' State is reset to hover before the event is raised, so the earlier value is kept to
         ' choose the action.
-        temp = State
+        PressedPart = State
         State = 1
         Me.Invalidate()
 
-        If temp = 2 Then
+        If PressedPart = 2 Then
             RaiseEvent Click(Me, New ClickEventArgs(AlignmentState))
-        ElseIf temp = 3 Then
+        ElseIf PressedPart = 3 Then
             ShowAlignMenu()
         End If
     End Sub
@@ -220,7 +220,7 @@ Public Class PopupAlign
         DrawGradient(hdcMem, 0, 0, PictureBox1.Width, PictureBox1.Height, ColorTranslator.ToWin32(SystemColors.Control), ColorTranslator.ToWin32(SystemColors.Control), False, 1)
         For imgy = 0 To 2
             For imgx = 0 To 2
-                DrawBitmapEx(hdcMem, 8 + imgx * 28, 8 + imgy * 27, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, &HCC0020)
+                DrawBitmapEx(hdcMem, 8 + imgx * 28, 8 + imgy * 27, 16, 15, BtnImage, imgx * 16, imgy * 15, 16, 15, SRCCOPY)
             Next
         Next
 
@@ -231,16 +231,16 @@ Public Class PopupAlign
             ' Sunken edge while pressed, raised edge on hover. Each frame sits 3 pixels outside
             ' the 16x15 icon.
             If MouseDown Then
-                DrawEdge(hdcMem, r, 2, 15)
+                DrawEdge(hdcMem, r, BDR_SUNKENOUTER, BF_RECT)
             Else
-                DrawEdge(hdcMem, r, 4, 15)
+                DrawEdge(hdcMem, r, BDR_RAISEDINNER, BF_RECT)
             End If
         End If
 
         Dim rr As RECT
         SetRect(rr, 0, 0, PictureBox1.Width, PictureBox1.Height)
-        DrawEdge(hdcMem, rr, 5, 15)
-        BitBlt(DC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
+        DrawEdge(hdcMem, rr, EDGE_RAISED, BF_RECT)
+        BitBlt(DC, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcMem, e.ClipRectangle.Left, e.ClipRectangle.Top, SRCCOPY)
 
         DeleteCompatibleBuffer(hdcMem)
         e.Graphics.ReleaseHdc(DC)
@@ -248,29 +248,29 @@ Public Class PopupAlign
 
     Private Sub ShowAlignMenu()
         mX = -1 : mY = -1
-        ' -20 is GWL_EXSTYLE. 136 is WS_EX_TOPMOST plus WS_EX_TOOLWINDOW. With parent 0 the picker
-        ' becomes a top-level window that can extend beyond the 35x22 button.
-        SetWindowLong(PictureBox1.Handle.ToInt32, -20, 136)
+        ' With parent 0 the picker becomes a top-level window that can extend beyond the 35x22
+        ' button.
+        SetWindowLong(PictureBox1.Handle.ToInt32, GWL_EXSTYLE, WS_EX_TOPMOST Or WS_EX_TOOLWINDOW)
         SetParent(PictureBox1.Handle.ToInt32, 0)
 
-        Dim rc As RECT, h As Integer, y As Integer, x As Integer
+        Dim rc As RECT, h As Integer, x As Integer, w As Integer
         GetWindowRect(Me.Handle.ToInt32, rc)
 
-        ' h and x are the picker's height and width; y is its left edge in screen coordinates.
-        h = 85 : x = 88
+        ' h and w are the picker's height and width; x is its left edge in screen coordinates.
+        h = 85 : w = 88
         ' The picker aligns with the button's left edge, or with its right edge if it would pass
         ' the primary screen's right side.
-        If rc.Right < Screen.PrimaryScreen.Bounds.Width - x Then
-            y = rc.Left - 1
+        If rc.Right < Screen.PrimaryScreen.Bounds.Width - w Then
+            x = rc.Left - 1
         Else
-            y = rc.Right + 1 - x
+            x = rc.Right + 1 - w
         End If
 
         ' With no room below, the picker opens above the button.
         If rc.Bottom < Screen.PrimaryScreen.Bounds.Height - h Then
-            PictureBox1.SetBounds(y, rc.Bottom, x, h)
+            PictureBox1.SetBounds(x, rc.Bottom, w, h)
         Else
-            PictureBox1.SetBounds(y, rc.Top - h, x, h)
+            PictureBox1.SetBounds(x, rc.Top - h, w, h)
         End If
 
         PictureBox1.Visible = True
