@@ -71,13 +71,13 @@ Public Class PopupColor
         End Select
         ' 0 = back colour, 1 = text colour, 2 = pen. Any other value draws no icon.
         Select Case itemSelected
-            Case 0 : API.DrawIconEx(hdcImg, 3, 1, IconBackColor.Handle.ToInt32, 16, 16, 0, 0, &H3)
-            Case 1 : API.DrawIconEx(hdcImg, 3, 1, IconTextColor.Handle.ToInt32, 16, 16, 0, 0, &H3)
-            Case 2 : API.DrawIconEx(hdcImg, 3, 1, IconPen.Handle.ToInt32, 16, 16, 0, 0, &H3)
+            Case 0 : API.DrawIconEx(hdcImg, 3, 1, IconBackColor.Handle.ToInt32, 16, 16, 0, 0, API.DI_NORMAL)
+            Case 1 : API.DrawIconEx(hdcImg, 3, 1, IconTextColor.Handle.ToInt32, 16, 16, 0, 0, API.DI_NORMAL)
+            Case 2 : API.DrawIconEx(hdcImg, 3, 1, IconPen.Handle.ToInt32, 16, 16, 0, 0, API.DI_NORMAL)
         End Select
-        DrawBitmapEx(hdcImg, 26, 10, 5, 3, arrowBmp, 0, 0, 5, 3, 8913094)
+        DrawBitmapEx(hdcImg, 26, 10, 5, 3, arrowBmp, 0, 0, 5, 3, API.SRCAND)
         DrawGradient(hdcImg, 3, 15, 16, 3, iColor, iColor, False, 1)
-        API.BitBlt(hdcButton, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcImg, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
+        API.BitBlt(hdcButton, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcImg, e.ClipRectangle.Left, e.ClipRectangle.Top, API.SRCCOPY)
         DeleteCompatibleBuffer(hdcImg)
         e.Graphics.ReleaseHdc(hdcButton)
 
@@ -243,12 +243,12 @@ Public Class PopupColor
         DrawGradient(hdcImg, 8, 8, 138, 18, 8421504, ColorTranslator.ToWin32(SystemColors.Control), True, 1)
         ' Converts 8 points to device pixels using the DC's vertical resolution. A negative
         ' height selects by character height.
-        hFont = API.CreateFont(-MulDiv(8, API.GetDeviceCaps(hdcImg, 90), 72), 0, 0, 0, 400, 0, 0, 0, 1, 0, 0, 0, 48, "Tahoma")
+        hFont = API.CreateFont(-MulDiv(8, API.GetDeviceCaps(hdcImg, API.LOGPIXELSY), 72), 0, 0, 0, API.FW_NORMAL, 0, 0, 0, API.DEFAULT_CHARSET, API.OUT_DEFAULT_PRECIS, API.CLIP_DEFAULT_PRECIS, API.DEFAULT_QUALITY, API.FF_MODERN, "Tahoma")
         hOldFont = API.SelectObject(hdcImg, hFont)
         API.SetRect(rct, 8, 8, 146, 26)
         API.SetBkMode(hdcImg, 1)
         ' 18 is the character count of the string. Change both together.
-        API.DrawText(hdcImg, "User-Defined Color", 18, rct, 37)
+        API.DrawText(hdcImg, "User-Defined Color", 18, rct, API.DT_CENTER Or API.DT_VCENTER Or API.DT_SINGLELINE)
         ' The old font is put back before the new one is deleted, so the DC never holds a
         ' deleted font.
         API.SelectObject(hdcImg, hOldFont)
@@ -261,9 +261,9 @@ Public Class PopupColor
         If LeftButtonDown Then
             API.SetRect(rct, 5, 5, 149, 29)
             If Draging Then
-                API.DrawEdge(hdcImg, rct, &H2, &HF)
+                API.DrawEdge(hdcImg, rct, API.BDR_SUNKENOUTER, API.BF_RECT)
             Else
-                API.DrawEdge(hdcImg, rct, 4, &HF)
+                API.DrawEdge(hdcImg, rct, API.BDR_RAISEDINNER, API.BF_RECT)
             End If
         Else
             If SelCol >= 0 And SelRow >= 0 Then
@@ -271,15 +271,15 @@ Public Class PopupColor
                 ' in GetItemSelected.
                 API.SetRect(rct, 8 + (SelCol * 18) - 3, 32 + (SelRow * 18) - 3, 8 + (SelCol * 18) + 12 + 3, 32 + (SelRow * 18) + 12 + 3)
                 If Draging Then
-                    API.DrawEdge(hdcImg, rct, &H2, &HF)
+                    API.DrawEdge(hdcImg, rct, API.BDR_SUNKENOUTER, API.BF_RECT)
                 Else
-                    API.DrawEdge(hdcImg, rct, 4, &HF)
+                    API.DrawEdge(hdcImg, rct, API.BDR_RAISEDINNER, API.BF_RECT)
                 End If
             End If
         End If
         API.SetRect(rct, 0, 0, PictureBox1.Width, PictureBox1.Height)
-        API.DrawEdge(hdcImg, rct, &H5, &HF)
-        API.BitBlt(hdcButton, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcImg, e.ClipRectangle.Left, e.ClipRectangle.Top, &HCC0020)
+        API.DrawEdge(hdcImg, rct, API.EDGE_RAISED, API.BF_RECT)
+        API.BitBlt(hdcButton, e.ClipRectangle.Left, e.ClipRectangle.Top, e.ClipRectangle.Width, e.ClipRectangle.Height, hdcImg, e.ClipRectangle.Left, e.ClipRectangle.Top, API.SRCCOPY)
         DeleteCompatibleBuffer(hdcImg)
         e.Graphics.ReleaseHdc(hdcButton)
 
@@ -293,27 +293,27 @@ Public Class PopupColor
     Private Sub ShowColorList()
         SelCol = -1
         SelRow = -1
-        API.SetWindowLong(PictureBox1.Handle.ToInt32, -20, 136)
+        API.SetWindowLong(PictureBox1.Handle.ToInt32, API.GWL_EXSTYLE, API.WS_EX_TOPMOST Or API.WS_EX_TOOLWINDOW)
         API.SetParent(PictureBox1.Handle.ToInt32, 0)
-        Dim intY, intLeft, intX As Integer
-        Dim rctDsk As API.RECT
-        API.GetWindowRect(Me.Handle.ToInt32, rctDsk)
+        Dim intHeight, intLeft, intWidth As Integer
+        Dim rctButton As API.RECT
+        API.GetWindowRect(Me.Handle.ToInt32, rctButton)
         ' 154 x 124 fits the palette: 8 + 7*18 + 12 + 8 = 154 wide and 32 + 4*18 + 12 + 8 =
         ' 124 high.
-        intY = 124
-        intX = 154
+        intHeight = 124
+        intWidth = 154
         ' Left-aligns with the button when the popup fits on the primary screen. Otherwise it
         ' right-aligns: a button right edge of 900 on a 1024-wide screen gives 901 - 154 =
         ' 747.
-        If rctDsk.Right < (Screen.PrimaryScreen.Bounds.Width - intX) Then
-            intLeft = rctDsk.Left - 1
+        If rctButton.Right < (Screen.PrimaryScreen.Bounds.Width - intWidth) Then
+            intLeft = rctButton.Left - 1
         Else
-            intLeft = rctDsk.Right + 1 - intX
+            intLeft = rctButton.Right + 1 - intWidth
         End If
-        If rctDsk.Top < (Screen.PrimaryScreen.Bounds.Height - intY) Then
-            PictureBox1.SetBounds(intLeft, rctDsk.Top, intX, intY)
+        If rctButton.Top < (Screen.PrimaryScreen.Bounds.Height - intHeight) Then
+            PictureBox1.SetBounds(intLeft, rctButton.Top, intWidth, intHeight)
         Else
-            PictureBox1.SetBounds(intLeft, rctDsk.Bottom - intY, intX, intY)
+            PictureBox1.SetBounds(intLeft, rctButton.Bottom - intHeight, intWidth, intHeight)
         End If
         PictureBox1.Visible = True
         API.SetCapture(PictureBox1.Handle.ToInt32)
