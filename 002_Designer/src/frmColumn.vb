@@ -104,13 +104,13 @@ Public Class frmColumn
 
         If fg.Column(m_ColId).CellType = FlexCell.Grid.CellTypeEnum.ecCbo Then
             If fg.ComboBox(m_ColId).Items.Count > 0 Then
-                Dim temp_String As String
+                Dim strList As String
                 For i As Integer = 0 To fg.ComboBox(m_ColId).Items.Count - 1
                     ' Each item is followed by vbCrLf, so items A and B give "A" & vbCrLf & "B" &
                     ' vbCrLf.
-                    temp_String = temp_String & fg.ComboBox(m_ColId).Items(i) & vbCrLf
+                    strList = strList & fg.ComboBox(m_ColId).Items(i) & vbCrLf
                 Next i
-                txtList.Text = temp_String
+                txtList.Text = strList
             End If
         End If
     End Sub
@@ -119,7 +119,7 @@ Public Class frmColumn
     ''' Only TextBox (0) and ComboBox (1) take a mask. Decimal length is enabled only with mask 6 -
     ''' Numeric, and the list only for ComboBox.
     ''' </summary>
-    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboCellType.SelectedIndexChanged
+    Private Sub cboCellType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboCellType.SelectedIndexChanged
         Select Case cboCellType.SelectedIndex
             Case 0
                 cboMask.Enabled = True
@@ -201,10 +201,10 @@ Public Class frmColumn
             Exit Sub
         End If
 
-        fg.Column(m_ColId).CellType = CShort(cboCellType.SelectedIndex)
-        fg.Column(m_ColId).Mask = CShort(cboMask.SelectedIndex)
-        fg.Column(m_ColId).Alignment = CShort(cboAlign.SelectedIndex)
-        fg.Column(m_ColId).UserSortIndicator = CShort(cboUserSortIndicator.SelectedIndex)
+        fg.Column(m_ColId).CellType = cboCellType.SelectedIndex
+        fg.Column(m_ColId).Mask = cboMask.SelectedIndex
+        fg.Column(m_ColId).Alignment = cboAlign.SelectedIndex
+        fg.Column(m_ColId).UserSortIndicator = cboUserSortIndicator.SelectedIndex
         ' CInt rounds half to even, so "5.5" gives 6 and "2.5" gives 2.
         fg.Column(m_ColId).MaxLength = CInt(Val(txtMaxLength.Text))
         fg.Column(m_ColId).DecimalLength = CInt(Val(txtDecimalLength.Text))
@@ -215,7 +215,7 @@ Public Class frmColumn
         ' Row 0 holds the column title, so the title text and title alignment are set on that
         ' cell.
         fg.Cell(0, m_ColId).Text = txtColTitle.Text
-        fg.Cell(0, m_ColId).Alignment = CShort(cboCellAlign.SelectedIndex)
+        fg.Cell(0, m_ColId).Alignment = cboCellAlign.SelectedIndex
 
         If cboCellType.SelectedIndex = 1 Then
             Dim arrLists As Object
