@@ -89,9 +89,9 @@ Partial Public Class frmMain
         ' Cell 1,1 is selected so that it matches the "R1:C1" status text set above.
         Grid1.Range(1, 1, 1, 1).SelectCells()
 
-        Dim i As FontFamily
-        For Each i In FontFamily.Families()
-            cboFontName.Items.Add(i.Name)
+        Dim family As FontFamily
+        For Each family In FontFamily.Families()
+            cboFontName.Items.Add(family.Name)
         Next
         cboFontName.Text = Grid1.DefaultFont.Name
 
