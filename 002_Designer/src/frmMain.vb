@@ -543,7 +543,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub mhuHTMLHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHTMLHelp.Click
+    Private Sub mnuHTMLHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHTMLHelp.Click
         Dim HelpFile As String
 
         ' StartupPath can already end in a backslash, for example at a drive root. Adding another
