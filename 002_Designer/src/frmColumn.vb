@@ -219,9 +219,10 @@ Public Class frmColumn
 
         If cboCellType.SelectedIndex = 1 Then
             Dim arrLists As Object
-            ' The line breaks that end the text are dropped first, so "A" & vbCrLf & "B" & vbCrLf
-            ' gives the two entries A and B, and each entry is added.
-            arrLists = Split(txtList.Text.TrimEnd(ControlChars.Cr, ControlChars.Lf), vbCrLf)
+            ' The line breaks that end the text are dropped first, and a line break is vbCrLf as
+            ' loaded or vbLf as typed, so "A" & vbLf & "B" & vbCrLf gives the two entries A and B,
+            ' and each entry is added.
+            arrLists = Split(Replace(txtList.Text, vbCrLf, vbLf).TrimEnd(ControlChars.Cr, ControlChars.Lf), vbLf)
 
             If UBound(arrLists) >= 0 Then
                 ' The existing items are cleared, so the text replaces the list rather than adding

@@ -44,7 +44,8 @@ Public Class DesignerTests
                    Dim form As Designer.frmMain = Open()
                    form.Grid1.Range(1, 2, 1, 2).SelectCells()
                    ' The first OK has a max length out of range, the second a decimal length, the third passes.
-                   ' The fourth and fifth make it a combo column: the list typed at the fourth stays as it is.
+                   ' The fourth and fifth make it a combo column: the list typed at the fourth, its lines
+                   ' ending in a line feed as a typed TextBox gives them, stays as it is.
                    Dim maxLength() As String = {"40000", "12", "12", "12", "12"}, decimals() As String = {"2", "9", "2", "2", "2"}
                    Dim tries As Integer
                    Ui.Answer = Function(f)
@@ -53,7 +54,7 @@ Public Class DesignerTests
                                    Ui.Get(Of ComboBox)(f, "cboMask").SelectedIndex = 6
                                    Ui.Get(Of TextBox)(f, "txtColTitle").Text = "Price"
                                    If tries >= 3 Then Ui.Get(Of ComboBox)(f, "cboCellType").SelectedIndex = 1
-                                   If tries = 3 Then Ui.Get(Of TextBox)(f, "txtList").Text = "A" & vbCrLf & "B"
+                                   If tries = 3 Then Ui.Get(Of TextBox)(f, "txtList").Text = "A" & vbLf & "B"
                                    Dim ok As Button = Ui.Get(Of Button)(f, "cmdOK")
                                    f.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
                                    tries += 1
